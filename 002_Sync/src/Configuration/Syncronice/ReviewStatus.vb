@@ -1,0 +1,17 @@
+Option Compare Binary
+Option Explicit On
+Option Infer Off
+Option Strict On
+
+Imports Sync.Utility
+
+Namespace Configuration.Syncronice
+    ''' <summary>
+    ''' Explicit numbers keep each status's value fixed if members are reordered.
+    ''' </summary>
+    Public Enum ReviewStatus
+        PendingReview = 0
+        Reviewed = 1
+        Removed = 2
+    End Enum
+End Namespace
