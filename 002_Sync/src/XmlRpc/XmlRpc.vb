@@ -36,6 +36,7 @@ Namespace XmlRpc
                                                  SecurityProtocolType.Tls12
 
                 Dim instense As GetHostingsItf = DirectCast(XmlRpcProxyGen.Create(GetType(GetHostingsItf)), GetHostingsItf)
+                instense.Url = My.Settings.Default.XmlRpcHost & "/special/dhRpc/interface.php"
 
                 ' Credentials travel as method parameters here, while the configuration call sends
                 ' them as HTTP credentials.
@@ -109,6 +110,7 @@ Namespace XmlRpc
                                                  SecurityProtocolType.Tls12
 
                 Dim instense As GetCorreoPlusItf = DirectCast(XmlRpcProxyGen.Create(GetType(GetCorreoPlusItf)), GetCorreoPlusItf)
+                instense.Url = My.Settings.Default.XmlRpcHost & "/special/api.php"
 
                 Dim tracer As XmlRpcTracer = New XmlRpcTracer
 

@@ -88,11 +88,11 @@ Namespace Configuration.Executing
             Dim xmlNode As XmlNode = GetNode(xmlDoc, strTask, strTag)
 
             If Not xmlNode Is Nothing Then
-                xmlNode.Attributes.Item("State").Value = eState
+                xmlNode.Attributes("State").Value = eState
             Else
                 If strTask = Nothing AndAlso strTag = Nothing Then
                     For Each xmlNode In xmlDoc.SelectSingleNode(tokenXML & "/tasks").ChildNodes
-                        xmlNode.Attributes.Item("State").Value = eState
+                        xmlNode.Attributes("State").Value = eState
                     Next
                 Else
                     Console.WriteLine("Non atopou o elemento para cambiarlle o estado")
@@ -201,7 +201,7 @@ Namespace Configuration.Executing
             xmlNodes = xmlDoc.SelectSingleNode(tokenXML & "/tasks")
 
             For Each xmlNode As XmlNode In xmlNodes.ChildNodes
-                If xmlNode.Attributes.Item("Name").Value = strTask AndAlso strTag = xmlNode.Attributes.Item("Tag").Value Then
+                If xmlNode.Attributes("Name").Value = strTask AndAlso strTag = xmlNode.Attributes("Tag").Value Then
                     Return xmlNode
                 End If
             Next

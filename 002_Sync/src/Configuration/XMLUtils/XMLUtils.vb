@@ -103,7 +103,7 @@ Namespace Configuration.XMLUtils
         ''' </summary>
         Friend Function GetAtributeValueAtNodeXML(xmlNode As XmlNode, strAttribute As String)
             Try
-                Return xmlNode.Attributes.Item(strAttribute).Value
+                Return xmlNode.Attributes(strAttribute).Value
             Catch ex As Exception
                 Return Nothing
             End Try
