@@ -31,7 +31,7 @@ Public Module Servers
         File.WriteAllText(strAccounts, File.ReadAllText(Path.Combine(BaseDir, "accounts.xml")) _
                           .Replace("{WEBDAV}", "http://127.0.0.1:" & WebDavPort).Replace("{FTP}", FtpHost))
         Start("api", ApiPort, "mono", """" & Path.Combine(BaseDir, "ApiServer.exe") & """ " & ApiPort & " """ & strAccounts & """")
-        Global.Sync.My.Settings.Default.XmlRpcHost = "http://127.0.0.1:" & ApiPort
+        Global.Sync.My.Settings.Default("XmlRpcHost") = "http://127.0.0.1:" & ApiPort
     End Sub
 
     Public Sub Start(strName As String, iPort As Integer, strFile As String, strArgs As String)

@@ -7,14 +7,14 @@ Public Class frmAskUser
         DelFile
     End Enum
 
-    Private eAccionSelected As Sync.Data.Task.RespToDo = Sync.Data.Task.RespToDo.Unknow
+    Private eAccionSelected As Sync.Data.Task.RespToDo = Sync.Data.Task.RespToDo.Undefined
 
     Private Function CallBack() As Boolean
 
     End Function
 
     ''' <summary>
-    ''' Returns the button the user picked, or Unknow if the dialog is closed another way. AddFile
+    ''' Returns the button the user picked, or Undefined if the dialog is closed another way. AddFile
     ''' and ReplaceFile need fiFile. DelFile and ReplaceFile need dfFtp, and dfFtp is also read
     ''' whenever fiFile is Nothing.
     ''' </summary>
@@ -111,7 +111,7 @@ Public Class frmAskUser
     End Sub
 
     Private Sub AcceptAllQuestion(ByVal sender As Object, ByVal e As System.EventArgs) Handles buYesReplaceAll.Click, buYesAddAll.Click, buYesDelAll.Click
-        eAccionSelected = Sync.Data.Task.RespToDo.YesAll
+        eAccionSelected = Sync.Data.Task.RespToDo.YesToAll
         Me.Close()
     End Sub
 
@@ -121,7 +121,7 @@ Public Class frmAskUser
     End Sub
 
     Private Sub DenyAllQuestion(ByVal sender As Object, ByVal e As System.EventArgs) Handles buNoReplaceAll.Click, buNoAddAll.Click, buNoDelAll.Click
-        eAccionSelected = Sync.Data.Task.RespToDo.NoAll
+        eAccionSelected = Sync.Data.Task.RespToDo.NoToAll
         Me.Close()
     End Sub
 

@@ -34,20 +34,20 @@ Friend Class frmLogin
 
         'Default options
         task.AllwaysAskUser = False
-        task.WhenLocalNewFiles = Sync.Data.Task.AccionFile.UploadToHost
-        task.WhenLocalLackFiles = Sync.Data.Task.AccionFile.UploadToHost
-        task.WhenRemoteNewFiles = Sync.Data.Task.AccionFile.DownloadToLocal
-        task.WhenRemoteLackFiles = Sync.Data.Task.AccionFile.DoNothing
-        task.WhenExistsFile = Sync.Data.Task.AccionExists.Overwrite
+        task.WhenLocalNewFiles = Sync.Data.Task.AccionFile.Dothing
+        task.WhenLocalLackFiles = Sync.Data.Task.AccionFile.Dothing
+        task.WhenRemoteNewFiles = Sync.Data.Task.AccionFile.Dothing
+        task.WhenRemoteLackFiles = Sync.Data.Task.AccionFile.Anything
+        task.WhenExistsFile = Sync.Data.Task.AccionExists.Local
         task.ExploreSubFolders = True
         task.AddFolders = True
         task.DelFolders = True
-        task.WhenDelFolders = Sync.Data.Task.AccionFile.DeleteHostOrRemoteFile
+        task.WhenDelFolders = Sync.Data.Task.AccionFile.Dothing
         task.ExcludeHidenFiles = True
         task.ExcludeSystemFiles = True
         task.ExcludeLinksFiles = True
         task.ExludeFiles = "db|tmp"
-        task.Log = Sync.Data.Task.LogType.Error
+        task.Log = Sync.Data.Task.LogType.Resumido
 
         RaiseEvent CreatedTask(task)
     End Sub

@@ -36,7 +36,7 @@ Friend Class WD
                     fi.Name = wr.Name
                 End If
                 fi.Name = System.Web.HttpUtility.UrlDecode(fi.Name)
-                fi.FullName = u.Scheme & Uri.SchemeDelimiter & u.Host & wr.Url
+                fi.FullName = u.Scheme & Uri.SchemeDelimiter & u.Authority & wr.Url
                 fi.Size = wr.Size
                 fi.AccessTo = wr.Modified
                 fi.IsDirectory = wr.IsDirectory

@@ -35,7 +35,7 @@ Module Syncronize
     Private dlgAddValue As AddValue
 
     Private fAskUser As frmAskUser
-    Private fNotify As frmNotify
+    Private fNotify As frmAskUser
     Private dlgCloseFrmQuestion As CloseFrmQuestion
 
     Private frm As frmMain
@@ -82,7 +82,7 @@ Module Syncronize
 
     ''' <summary>
     ''' The task list is read again on every call. A name is returned only while a thread exists and
-    ''' the last entry is Executing.
+    ''' the last entry is Start.
     ''' </summary>
     Friend ReadOnly Property TaskRunning() As String
         Get
@@ -92,7 +92,7 @@ Module Syncronize
             bIsLastCancelling = thExec IsNot Nothing
             If (bIsLastCancelling AndAlso
                 tskOn.Items.Count > 0 AndAlso
-                tskOn.Items(tskOn.Items.Count - 1).State = Sync.Utils.Utils.AccionWithTask.Executing) Then
+                tskOn.Items(tskOn.Items.Count - 1).State = Sync.Utils.Utils.AccionWithTask.Start) Then
                 Return tskOn.Items(tskOn.Items.Count - 1).Name
             End If
             Return Nothing
@@ -109,7 +109,7 @@ Module Syncronize
         ' The running thread is aborted only when there is no second queued task, when no task is
         ' given, or when the given task is the one executing. Cancelling a waiting task leaves the
         ' current run alone.
-        If (tskOn.Items.Count < 2 OrElse tsk Is Nothing OrElse (tsk IsNot Nothing AndAlso tsk.State = Sync.Utils.Utils.AccionWithTask.Executing)) Then
+        If (tskOn.Items.Count < 2 OrElse tsk Is Nothing OrElse (tsk IsNot Nothing AndAlso tsk.State = Sync.Utils.Utils.AccionWithTask.Start)) Then
             If (thExec IsNot Nothing) Then
                 Try
                     thExec.Abort()
@@ -125,14 +125,14 @@ Module Syncronize
             End If
         End If
 
-        ' A single cancel marks that task HasError, while cancelling all marks every queued task
-        ' Cancelled.
+        ' A single cancel marks that task Cancel, while cancelling all marks every queued task
+        ' CancelAll.
         If (Not bIsCancellingAll And Not tsk Is Nothing) Then
-            ChangeStateTask(tsk, Sync.Utils.Utils.AccionWithTask.HasError)
+            ChangeStateTask(tsk, Sync.Utils.Utils.AccionWithTask.Cancel)
 
         ElseIf (bIsCancellingAll) Then
             For Each tsk2 As Sync.Configuration.Executing.Value In tskOn.Items
-                ChangeStateTask(tsk2, Sync.Utils.Utils.AccionWithTask.Cancelled)
+                ChangeStateTask(tsk2, Sync.Utils.Utils.AccionWithTask.CancelAll)
             Next
         End If
         Return eRes
@@ -163,19 +163,19 @@ Module Syncronize
         Dim iIndexFL As Integer = -1
 
         Try
-            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.Executing)
+            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.Start)
 
             AddToLog("Ejecutando la sincronización de: " & tk.Name, System.Drawing.SystemColors.Window)
 
             Dim dtIni As Date = Now
             ' AddToLog runs synchronously through Invoke, so this is the index of the start
-            ' message. A NoFilter log copies the list from here on.
+            ' message. A Detallado log copies the list from here on.
             iIndexFL = ListViewLog.Items.Count - 1
 
             If (Not My.Computer.Network.IsAvailable) Then
                 strAllLog = "No hay conexión con internet, por lo que se canceló la ejecución de " & strAppName
                 AddToLog(strAllLog, Sync.Utils.Utils.k_ColorError)
-                ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.HasError)
+                ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.Cancel)
             Else
                 SetAddValue(0, 0, 0)
 
@@ -196,16 +196,16 @@ Module Syncronize
             FormMain.niMain.ShowBalloonTip(0, FormMain.niMain.BalloonTipTitle, "Sincronización completa de " & tskActual.Name & "!", ToolTipIcon.Info)
 
         Catch ex As UserCancelException
-            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.HasError)
+            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.Cancel)
             strAllLog = strAllLog & vbNewLine & Now.ToString() & vbTab & "Se lanzó un UserCancelException: " & ex.Message
 
         Catch ex As System.Threading.ThreadAbortException
-            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.HasError)
+            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.Cancel)
             strAllLog = strAllLog & vbNewLine & Now.ToString() & vbTab & "Se lanzó una ThreadAbortException: " & ex.Message
 
         Catch ex As Exception
             MsgBox("No se ha terminado correctamente la ejecución de la tarea porque se produjo el siguiente error:" & vbNewLine & ex.Message, MsgBoxStyle.Critical)
-            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.HasError)
+            ChangeStateTask(tskActual, Sync.Utils.Utils.AccionWithTask.Cancel)
             strAllLog = strAllLog & vbNewLine & Now.ToString() & vbTab & "Se lanzó una Exception: " & ex.Message
 
         Finally
@@ -218,12 +218,12 @@ Module Syncronize
 
                 If tk IsNot Nothing Then
                     Select Case tk.Log
-                        Case Task.LogType.NoFilter
-                            ' NoFilter replaces the collected messages with every list line of
-                            ' this run. OnlyErrors keeps only what was collected in strAllLog.
+                        Case Task.LogType.Detallado
+                            ' Detallado replaces the collected messages with every list line of
+                            ' this run. Resumido keeps only what was collected in strAllLog.
                             strAllLog = GetLog(iIndexFL)
 
-                        Case Task.LogType.OnlyErrors
+                        Case Task.LogType.Resumido
 
                     End Select
 
@@ -355,14 +355,14 @@ Module Syncronize
                 For Each sf As Configuration.Syncronice.SyncronizedFile In htSinc.Values
                     Dim lf As FileLocal = GetLocalFile(sf, lsLocalFiles)
                     Dim rf As Sync.Remoto.File = GetRemoteFile(sf, lsRemoteFiles)
-                    ' Status starts at None. The rebuild below reuses the old record only for
-                    ' entries still at None, so any entry that was refreshed gets fresh dates.
-                    sf.Status = Configuration.Syncronice.ReviewStatus.None
+                    ' Status starts at PendingReview. The rebuild below reuses the old record only for
+                    ' entries still at PendingReview, so any entry that was refreshed gets fresh dates.
+                    sf.Status = Configuration.Syncronice.ReviewStatus.PendingReview
 
-                    ' The file is gone on both sides, so it is marked Deleted. It then has no
+                    ' The file is gone on both sides, so it is marked Removed. It then has no
                     ' remote match when the state is rebuilt and drops out of the saved record.
                     If (lf Is Nothing AndAlso rf Is Nothing) Then
-                        sf.Status = Configuration.Syncronice.ReviewStatus.Deleted
+                        sf.Status = Configuration.Syncronice.ReviewStatus.Removed
 
                     ElseIf (Not lf Is Nothing AndAlso Not rf Is Nothing) Then
                         If Not lf.IsDirectory Then
@@ -376,13 +376,13 @@ Module Syncronize
                             If (nLVin > nLVde) Then
                                 'Uploading File'
                                 If Remoto.Utils.UploadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto) Then
-                                    sf.Status = Configuration.Syncronice.ReviewStatus.Refreshed
+                                    sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
                                 End If
 
                             ElseIf (nLVin < nLVde) Then
                                 'Downloading File'
                                 If Remoto.Utils.DownloadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto) Then
-                                    sf.Status = Configuration.Syncronice.ReviewStatus.Refreshed
+                                    sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
                                 End If
                             End If
                         End If
@@ -394,14 +394,14 @@ Module Syncronize
                         If (lf.File.LastWriteTime > sf.Local) Then
                             'Uploading File'
                             If Remoto.Utils.UploadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto) Then
-                                sf.Status = Configuration.Syncronice.ReviewStatus.Refreshed
+                                sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
                             End If
 
                         Else
                             'Delete on local machine
                             IO.File.Delete(strLocalPath & "\" & sf.Name)
                             If Not IO.File.Exists(strLocalPath & "\" & sf.Name) Then
-                                sf.Status = Configuration.Syncronice.ReviewStatus.Deleted
+                                sf.Status = Configuration.Syncronice.ReviewStatus.Removed
                             End If
                         End If
 
@@ -412,12 +412,12 @@ Module Syncronize
                             'Downloading File'
                             Remoto.Utils.DownloadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto)
                             If IO.File.Exists(strLocalPath & "\" & sf.Name) Then
-                                sf.Status = Configuration.Syncronice.ReviewStatus.Refreshed
+                                sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
                             End If
                         Else
                             'Delete on remote machine
                             If Remoto.Utils.RemoveFiles(strURLPath & sf.Name, tk.Hosting, strResRemoto, rf.IsDirectory, True) Then
-                                sf.Status = Configuration.Syncronice.ReviewStatus.Deleted
+                                sf.Status = Configuration.Syncronice.ReviewStatus.Removed
                             End If
                         End If
                     End If
@@ -492,7 +492,7 @@ Module Syncronize
 
                     If (htSinc.ContainsKey(lf.File.Name)) Then
                         Dim sf As Configuration.Syncronice.SyncronizedFile = htSinc(lf.File.Name)
-                        If (sf.Status = Configuration.Syncronice.ReviewStatus.None) Then
+                        If (sf.Status = Configuration.Syncronice.ReviewStatus.PendingReview) Then
                             lsSinc.Add(sf)
                             bIsNew = False
                         End If
@@ -582,7 +582,7 @@ Module Syncronize
     End Function
 
     ''' <summary>
-    ''' A directory is refused when AddFolders is off. Ignore accepts without asking. If neither
+    ''' A directory is refused when AddFolders is off. Anything accepts without asking. If neither
     ''' rule applies, the function ends without Return and yields False.
     ''' </summary>
     Private Function AcceptAddFile(ByRef tk As Task, ByVal fiFile As FileLocal) As Boolean
@@ -590,11 +590,11 @@ Module Syncronize
             Return False
         End If
 
-        If (tk.WhenLocalNewFiles = Task.AccionFile.Ignore) Then
+        If (tk.WhenLocalNewFiles = Task.AccionFile.Anything) Then
             Return True
         End If
 
-        If (tk.AllwaysAskUser OrElse tk.WhenLocalNewFiles = Task.AccionFile.AskUser) Then
+        If (tk.AllwaysAskUser OrElse tk.WhenLocalNewFiles = Task.AccionFile.Ask) Then
             'SHOW DIALOG
             Return AcceptUserQuestion(tk, fiFile.File, Nothing, frmAskUser.eQuestion.AddFile)
         End If
@@ -606,9 +606,9 @@ Module Syncronize
 
         ' A directory with DelFolders off leaves bRes False.
         If (dfFtp.IsDirectory AndAlso Not tk.DelFolders) Then
-        ElseIf (tk.WhenLocalLackFiles = Task.AccionFile.Ignore) Then
+        ElseIf (tk.WhenLocalLackFiles = Task.AccionFile.Anything) Then
             bRes = True
-        ElseIf (tk.AllwaysAskUser OrElse tk.WhenLocalLackFiles = Task.AccionFile.AskUser) Then
+        ElseIf (tk.AllwaysAskUser OrElse tk.WhenLocalLackFiles = Task.AccionFile.Ask) Then
             'SHOW DIALOG
             bRes = AcceptUserQuestion(tk, Nothing, dfFtp, frmAskUser.eQuestion.DelFile)
         End If
@@ -616,9 +616,9 @@ Module Syncronize
         bDelContent = False
         If (dfFtp.IsDirectory AndAlso bRes) Then
             If (tk.ExploreSubFolders) Then
-                If (tk.WhenDelFolders = Task.AccionFile.Ignore) Then
+                If (tk.WhenDelFolders = Task.AccionFile.Anything) Then
                     bDelContent = True
-                ElseIf (tk.WhenDelFolders = Task.AccionFile.AskUser AndAlso
+                ElseIf (tk.WhenDelFolders = Task.AccionFile.Ask AndAlso
                         MsgBox("¿Desea eliminar todo el contenido de la carpeta " & dfFtp.Name & "?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) = MsgBoxResult.Yes) Then
                     bDelContent = True
                 End If
@@ -638,16 +638,16 @@ Module Syncronize
             Console.WriteLine("LAS FECHAS SON DISTINTAS:" & fiFile.FullName & " --- " & fiFile.LastWriteTime & vbTab & dfFtp.LastUpdate)
 
             Select Case tk.WhenExistsFile
-                Case Task.AccionExists.AskUser
+                Case Task.AccionExists.Ask
                     bRes = AcceptUserQuestion(tk, fiFile, dfFtp, frmAskUser.eQuestion.ReplaceFile)
 
-                Case Task.AccionExists.FileMoreRecent
+                Case Task.AccionExists.Recent
                     bRes = (fiFile.LastWriteTime > dfFtp.LastUpdate)
 
-                Case Task.AccionExists.Replace
+                Case Task.AccionExists.Local
                     Return True
 
-                Case Task.AccionExists.Ignore
+                Case Task.AccionExists.Ftp
                     Return False
             End Select
         End If
@@ -661,7 +661,7 @@ Module Syncronize
         Dim eRes As Task.RespToDo
 
         eRes = GetRespByTask(tk, eWhat)
-        If (eRes = Task.RespToDo.None) Then
+        If (eRes = Task.RespToDo.Undefined) Then
             ' The buffer holds 256 characters. GetWindowText returns the number of characters
             ' copied, which trims the padding from the title.
             Dim sbText As New StringBuilder(New String(" ", 256))
@@ -675,7 +675,7 @@ Module Syncronize
             ' instead of the dialog over the main form. Both dialogs run modally on the worker
             ' thread.
             If strTextParent <> FormMain.Text Then
-                fNotify = New frmNotify
+                fNotify = New frmAskUser
                 'Muestra el popup en la esquina inferior derecha
                 fNotify.Location = New Point(My.Computer.Screen.WorkingArea.Width - fNotify.Width, My.Computer.Screen.WorkingArea.Height - fNotify.Height)
                 eRes = fNotify.ShowDialog(fiFile, dfFTP, eWhat)
@@ -695,7 +695,7 @@ Module Syncronize
             End If
 
             ' Only YesToAll and NoToAll are remembered for the task; single answers are stored as
-            ' None so the next question is asked again.
+            ' Undefined so the next question is asked again.
             PutRespInTask(tk, eRes, eWhat)
         End If
 
@@ -704,7 +704,7 @@ Module Syncronize
                 Return True
             Case Task.RespToDo.No, Task.RespToDo.NoToAll
                 Return False
-            Case Task.RespToDo.None
+            Case Task.RespToDo.Undefined
                 ' A dialog closed without a choice ends the run through ExecTask's general
                 ' handler.
                 Throw New Exception("El usuario no ha selecionado ninguna opción.")
@@ -750,7 +750,7 @@ Module Syncronize
     ''' A remembered to-all answer for this kind of question skips the dialog.
     ''' </summary>
     Private Function GetRespByTask(ByVal tk As Task, ByVal eWhat As frmAskUser.eQuestion) As Task.RespToDo
-        Dim eRes As Task.RespToDo = Task.RespToDo.None
+        Dim eRes As Task.RespToDo = Task.RespToDo.Undefined
 
         If (Not tk Is Nothing) Then
             Select Case eWhat
@@ -768,7 +768,7 @@ Module Syncronize
     Private Sub PutRespInTask(ByRef tk As Task, ByVal resp As Task.RespToDo, ByVal eWhat As frmAskUser.eQuestion)
         If (Not tk Is Nothing) Then
             If (resp = Task.RespToDo.Yes OrElse resp = Task.RespToDo.No) Then
-                resp = Task.RespToDo.None
+                resp = Task.RespToDo.Undefined
             End If
 
             Select Case eWhat

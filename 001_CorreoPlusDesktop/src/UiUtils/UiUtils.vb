@@ -30,24 +30,24 @@ Module UiUtils
 
         ' Cambiamos a cor da liña si está cancelado ou rematouse a execución
         Select Case eaccion
-            Case Utils.AccionWithTask.ComenzarEjecucion
+            Case Utils.AccionWithTask.Start
                 strState = "En ejecución"
 
                 item.BackColor = Utils.k_ColorRun
-            Case Utils.AccionWithTask.Cancelar
+            Case Utils.AccionWithTask.Cancel
                 item.BackColor = Utils.k_ColorError
                 strState = "Cancelada"
 
                 ' Column 3 gets the current time only when the task ends through cancel or finish.
                 item.SubItems(3).Text = Now.ToString()
-            Case Utils.AccionWithTask.CancelarTodas
+            Case Utils.AccionWithTask.CancelAll
                 item.BackColor = Color.FromArgb(197, 165, 165)
                 strState = "Cancelada junto con las demás"
 
                 item.SubItems(3).Text = Now.ToString()
-            Case Utils.AccionWithTask.EsperaEjecucion
+            Case Utils.AccionWithTask.Wait
                 strState = "En espera"
-            Case Utils.AccionWithTask.FinalizarEjecucion
+            Case Utils.AccionWithTask.Finish
                 item.BackColor = Utils.k_ColorFinish
                 strState = "Ejecución finalizada"
 

@@ -18,15 +18,12 @@ Namespace My
         End Property
 
         '''<summary>Esquema y servidor de la API XML-RPC del proveedor.</summary>
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("https://sytatro.com")> _
-        Public Property XmlRpcHost() As String
+        Public ReadOnly Property XmlRpcHost() As String
             Get
                 Return CType(Me("XmlRpcHost"), String)
             End Get
-            Set(ByVal value As String)
-                Me("XmlRpcHost") = value
-            End Set
         End Property
     End Class
 End Namespace
