@@ -34,6 +34,16 @@ Public Module Servers
         Global.Sync.My.Settings.Default("XmlRpcHost") = "http://127.0.0.1:" & ApiPort
     End Sub
 
+    ''' <summary>Debian's rclone as the account's WebDAV server; its folder webdav is emptied.</summary>
+    Public Function StartWebDav() As String
+        Dim strRemote As String = Path.Combine(Path.GetTempPath(), "dav-" & WebDavPort, "webdav")
+        If Directory.Exists(strRemote) Then Directory.Delete(strRemote, True)
+        Directory.CreateDirectory(strRemote)
+        Start("webdav", WebDavPort, "rclone", "serve webdav """ & Path.GetDirectoryName(strRemote) & """ --addr 127.0.0.1:" & WebDavPort &
+              " --user " & DemoUser & " --pass " & DemoPassword)
+        Return strRemote
+    End Function
+
     Public Sub Start(strName As String, iPort As Integer, strFile As String, strArgs As String)
         If started.ContainsKey(strName) Then Return
         Dim p As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo(strFile, strArgs) With {.UseShellExecute = False})

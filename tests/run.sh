@@ -6,7 +6,7 @@ dotnet build Tests.vbproj -nologo -v q
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all LANG=es_ES.UTF-8 HOME="$(mktemp -d)"
 set +e
-mono "$runner" bin/Debug/net48/Tests.dll -noappdomain -parallel none | tee "$HOME/out.txt"
+xvfb-run -a mono "$runner" bin/Debug/net48/Tests.dll -noappdomain -parallel none | tee "$HOME/out.txt"
 rc=${PIPESTATUS[0]}
 awk -F'[:,] *' '/Tests  Total/ { print $2 - $4 - $6 - $8 " passed, " $4 + $6 " failed, " $8 " skipped" }' "$HOME/out.txt"
 exit $rc

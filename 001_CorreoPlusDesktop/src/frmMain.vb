@@ -60,12 +60,17 @@ Public Class frmMain
         End Using
     End Sub
 
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler Syncronize.SyncronizationEnded, AddressOf SyncronizationEnded
+    End Sub
+
     ''' <summary>
-    ''' Encola todas las tareas; cada fila toma la marca de su nueva entrada.
+    ''' Encola las tareas que no están ya en espera; cada fila toma la marca de su nueva entrada.
     ''' </summary>
     Private Sub buSync_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buSync.Click, tmSync.Tick
         Dim tskOn As New Tasks()
         For Each item As ListViewItem In lvTasks.Items
+            If item.SubItems(2).Text = "En espera" Then Continue For
             item.Tag = Guid.NewGuid().ToString()
             tskOn.Add(item.Text, Utils.AccionWithTask.Wait, item.Tag)
             item.SubItems(2).Text = "En espera"
