@@ -19,7 +19,10 @@ Public Class ProgramTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If form IsNot Nothing Then form.Close()
+        If form IsNot Nothing Then
+            form.Close()
+            form.Dispose()
+        End If
     End Sub
 
     ''' <summary>The account's task as the login saves it, on its own local and remote folders.</summary>
@@ -67,5 +70,103 @@ Public Class ProgramTests
         Assert.Equal("http://127.0.0.1:" & WebDavPort & "/webdav", frmMain.CurrentCorreoPlus.RemoteURL)
         Assert.Equal({"CorreoPlus", Path.Combine(strLocal, "CorreoPlus")}, {form.lvTasks.Items(0).Text, form.lvTasks.Items(0).SubItems(1).Text})
         Assert.True(form.niMain.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub SyncCarriesNewFilesAndFoldersBothWays()
+        Dim tk As Task = SaveTask("CorreoPlus")
+        Dim strLocalRoot As String = tk.LocalPath, strRemoteRoot As String = Path.Combine(strRemote, "CorreoPlus")
+        File.WriteAllText(Path.Combine(strLocalRoot, "local.txt"), "local")
+        File.WriteAllText(Path.Combine(strLocalRoot, "cache.tmp"), "excluded")
+        File.WriteAllText(Path.Combine(strLocalRoot, ".oculto"), "hidden")
+        File.SetAttributes(Path.Combine(strLocalRoot, ".oculto"), FileAttributes.Hidden)
+        Directory.CreateDirectory(Path.Combine(strLocalRoot, "sub local"))
+        File.WriteAllText(Path.Combine(strLocalRoot, "sub local", "dentro.txt"), "dentro")
+        File.WriteAllText(Path.Combine(strRemoteRoot, "remoto.txt"), "remoto")
+        Directory.CreateDirectory(Path.Combine(strRemoteRoot, "subremoto"))
+        File.WriteAllText(Path.Combine(strRemoteRoot, "subremoto", "r.txt"), "r")
+        Open()
+
+        SyncAndWait()
+
+        Assert.Equal("local", File.ReadAllText(Path.Combine(strRemoteRoot, "local.txt")))
+        Assert.Equal("dentro", File.ReadAllText(Path.Combine(strRemoteRoot, "sub local", "dentro.txt")))
+        Assert.False(File.Exists(Path.Combine(strRemoteRoot, "cache.tmp")))
+        Assert.False(File.Exists(Path.Combine(strRemoteRoot, ".oculto")))
+        Assert.Equal("remoto", File.ReadAllText(Path.Combine(strLocalRoot, "remoto.txt")))
+        Assert.Equal("r", File.ReadAllText(Path.Combine(strLocalRoot, "subremoto", "r.txt")))
+        Dim strStatus As String = File.ReadAllText(Utils.GetConfigurationUserPath() & "/SyncStatus.txt")
+        Assert.Contains("#remoto.txt|", strStatus)
+        Assert.Contains("\sub local#dentro.txt|", strStatus)
+        Assert.Equal({"Ejecutando la sincronización de: CorreoPlus", "Terminada la sincronización de: CorreoPlus"},
+                     form.lvLog.Items.Cast(Of ListViewItem).Select(Function(i) i.Text.Substring(i.Text.IndexOf(" ", 12) + 1)).ToArray())
+        Assert.Equal(0, form.pbProgress.Value)
+        Assert.Single(Directory.GetFiles(Utils.GetConfigurationUserPath() & "/Logs", "CorreoPlus_*.txt"))
+        Dim saved As Task = Sync.Configuration.Tasks.Tasks.Load(frmMain.CurrentCorreoPlus)(0)
+        Assert.True(saved.LastSyncEnd >= saved.LastSyncBegin AndAlso saved.LastSyncBegin > Now.AddMinutes(-5))
+    End Sub
+
+    <Fact>
+    Public Sub NextSyncCarriesChangesAndDeletions()
+        Dim tk As Task = SaveTask("CorreoPlus")
+        Dim strLocalRoot As String = tk.LocalPath, strRemoteRoot As String = Path.Combine(strRemote, "CorreoPlus")
+        For Each strName As String In {"cambia local.txt", "cambia remoto.txt", "borra local.txt", "borra remoto.txt"}
+            File.WriteAllText(Path.Combine(strLocalRoot, strName), "1")
+        Next
+        Open()
+        SyncAndWait()
+
+        File.WriteAllText(Path.Combine(strLocalRoot, "cambia local.txt"), "2 local")
+        File.SetLastWriteTime(Path.Combine(strLocalRoot, "cambia local.txt"), Now.AddMinutes(5))
+        File.WriteAllText(Path.Combine(strRemoteRoot, "cambia remoto.txt"), "2 remoto")
+        File.SetLastWriteTime(Path.Combine(strRemoteRoot, "cambia remoto.txt"), Now.AddMinutes(5))
+        File.Delete(Path.Combine(strLocalRoot, "borra local.txt"))
+        File.Delete(Path.Combine(strRemoteRoot, "borra remoto.txt"))
+        SyncAndWait()
+
+        Assert.Equal("2 local", File.ReadAllText(Path.Combine(strRemoteRoot, "cambia local.txt")))
+        Assert.Equal("2 remoto", File.ReadAllText(Path.Combine(strLocalRoot, "cambia remoto.txt")))
+        Assert.False(File.Exists(Path.Combine(strRemoteRoot, "borra local.txt")))
+        Assert.False(File.Exists(Path.Combine(strLocalRoot, "borra remoto.txt")))
+        Dim strStatus As String = File.ReadAllText(Utils.GetConfigurationUserPath() & "/SyncStatus.txt")
+        Assert.DoesNotContain("borra", strStatus)
+    End Sub
+
+    <Fact>
+    Public Sub CancelStopsTheRunAndTheQueueGoesOn()
+        Dim slow As Task = SaveTask("Uno")
+        SaveTask("Dos")
+        For i As Integer = 1 To 300
+            File.WriteAllText(Path.Combine(slow.LocalPath, "f" & i & ".txt"), "x")
+        Next
+        Open()
+
+        form.buSync.PerformClick()
+        Assert.Equal({"En ejecución", "En espera"}, {State(0), State(1)})
+        Assert.Equal(2, New Sync.Configuration.Executing.Tasks().Items.Count)
+        WaitFor(Function() form.lvLog.Items.Count > 0)
+        form.lvTasks.Items(0).Selected = True
+        form.buCancel.PerformClick()
+
+        Assert.Equal("Cancelada", State(0))
+        WaitFor(Function() State(1) = "Ejecución finalizada")
+        Assert.True(Directory.GetFiles(Path.Combine(strRemote, "Uno")).Length < 300)
+        WaitFor(Function() New Sync.Configuration.Executing.Tasks().Items.Count = 0)
+        ' The aborted run still writes its log on the way out.
+        WaitFor(Function() Directory.GetFiles(Utils.GetConfigurationUserPath() & "/Logs", "Uno_*.txt").Length = 1)
+        Assert.Contains("ThreadAbortException", File.ReadAllText(Directory.GetFiles(Utils.GetConfigurationUserPath() & "/Logs", "Uno_*.txt")(0)))
+        Threading.Thread.Sleep(500)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRemovesTheTask()
+        SaveTask("CorreoPlus")
+        Open()
+
+        form.lvTasks.Items(0).Selected = True
+        form.buDel.PerformClick()
+
+        Assert.Empty(form.lvTasks.Items)
+        Assert.Empty(Sync.Configuration.Tasks.Tasks.Load(frmMain.CurrentCorreoPlus))
     End Sub
 End Class

@@ -40,7 +40,7 @@ Public Module Servers
         If Directory.Exists(strRemote) Then Directory.Delete(strRemote, True)
         Directory.CreateDirectory(strRemote)
         Start("webdav", WebDavPort, "rclone", "serve webdav """ & Path.GetDirectoryName(strRemote) & """ --addr 127.0.0.1:" & WebDavPort &
-              " --user " & DemoUser & " --pass " & DemoPassword)
+              " --dir-cache-time 0s --user " & DemoUser & " --pass " & DemoPassword)
         Return strRemote
     End Function
 

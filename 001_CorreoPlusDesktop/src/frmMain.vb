@@ -62,6 +62,7 @@ Public Class frmMain
 
     Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         RemoveHandler Syncronize.SyncronizationEnded, AddressOf SyncronizationEnded
+        niMain.Visible = False
     End Sub
 
     ''' <summary>

@@ -391,7 +391,7 @@ Module Syncronize
                         ' The file is in the previous record but missing remotely. A local edit
                         ' since the record means it is uploaded again. Otherwise the missing
                         ' remote copy is taken as a deletion and is repeated locally.
-                        If (lf.File.LastWriteTime > sf.Local) Then
+                        If (DateDiff(DateInterval.Second, sf.Local, lf.File.LastWriteTime) > 0) Then
                             'Uploading File'
                             If Remoto.Utils.UploadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto) Then
                                 sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
