@@ -44,6 +44,15 @@ Public Module Servers
         Return strRemote
     End Function
 
+    ''' <summary>Debian's pyftpdlib for the user demo; its folder is emptied.</summary>
+    Public Function StartFtp() As String
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "ftp-" & FtpPort)
+        If Directory.Exists(strRoot) Then Directory.Delete(strRoot, True)
+        Directory.CreateDirectory(strRoot)
+        Start("ftp", FtpPort, "/bin/sh", "-c ""exec /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p " & FtpPort & " -w -d " & strRoot & " -u demo -P demo 2>/dev/null""")
+        Return strRoot
+    End Function
+
     Public Sub Start(strName As String, iPort As Integer, strFile As String, strArgs As String)
         If started.ContainsKey(strName) Then Return
         Dim p As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo(strFile, strArgs) With {.UseShellExecute = False})
