@@ -10,8 +10,13 @@ Namespace Configuration.Executing
     ''' </summary>
     Public Class Tasks
         Private arr As New List(Of Value)
+        ''' <summary>
+        ''' The window and the sync thread both read and write Tasks.xml: one at a time.
+        ''' </summary>
+        Private Shared ReadOnly oFileLock As New Object
 
         Sub New()
+            SyncLock oFileLock
             Dim xmlDoc As XmlDocument = GetXML()
 
             If xmlDoc Is Nothing Then
@@ -24,6 +29,7 @@ Namespace Configuration.Executing
                 arr.Add(New Value(GetAtributeValueAtNodeXML(node, "Name"), GetAtributeValueAtNodeXML(node, "State"), GetAtributeValueAtNodeXML(node, "Tag")))
             Next
             xmlDoc = Nothing
+            End SyncLock
         End Sub
 
         Default Public ReadOnly Property Item(iIndex As Integer) As Value
@@ -47,6 +53,7 @@ Namespace Configuration.Executing
         ''' both the file and the list.
         ''' </summary>
         Public Function Add(strTask As String, eState As AccionWithTask, strTag As String) As Value
+            SyncLock oFileLock
             Dim xmlDoc As XmlDocument = GetXML()
 
             Dim xmlNode As XmlNode
@@ -77,6 +84,7 @@ Namespace Configuration.Executing
             arr.Add(vTask)
 
             Return vTask
+            End SyncLock
         End Function
 
         ''' <summary>
@@ -84,6 +92,7 @@ Namespace Configuration.Executing
         ''' gets the new State; with only one given, nothing is changed or saved.
         ''' </summary>
         Public Sub Change(strTask As String, eState As AccionWithTask, strTag As String)
+            SyncLock oFileLock
             Dim xmlDoc As XmlDocument = GetXML()
             Dim xmlNode As XmlNode = GetNode(xmlDoc, strTask, strTag)
 
@@ -113,6 +122,7 @@ Namespace Configuration.Executing
                     arr = Nothing
                 End If
             End If
+            End SyncLock
         End Sub
         ''' <summary>
         ''' Matches on Name, State and Tag together, so an entry whose State changed in the file
@@ -152,6 +162,7 @@ Namespace Configuration.Executing
         ''' arr is touched.
         ''' </summary>
         Public Sub Remove(strTask As String, strTag As String)
+            SyncLock oFileLock
             Dim xmlDoc As XmlDocument = GetXML()
             Dim xmlNode As XmlNode = GetNode(xmlDoc, strTask, strTag)
 
@@ -168,6 +179,7 @@ Namespace Configuration.Executing
             If Not vTask Is Nothing Then
                 arr.Remove(vTask)
             End If
+            End SyncLock
         End Sub
 
         ''' <summary>
