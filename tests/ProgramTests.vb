@@ -159,8 +159,9 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub DeleteRemovesTheTask()
-        SaveTask("CorreoPlus")
+    Public Sub DeleteRemovesTheTaskAndItsRememberedHosting()
+        Dim strHostingKey As String = "SOFTWARE\Sytatro\welvaTix\" & Utils.GetCurrentNameUser() & "\" & SaveTask("CorreoPlus").Hosting.Host
+        Assert.NotNull(Microsoft.Win32.Registry.CurrentUser.OpenSubKey(strHostingKey))
         Open()
 
         form.lvTasks.Items(0).Selected = True
@@ -168,5 +169,6 @@ Public Class ProgramTests
 
         Assert.Empty(form.lvTasks.Items)
         Assert.Empty(Sync.Configuration.Tasks.Tasks.Load(frmMain.CurrentCorreoPlus))
+        Assert.Null(Microsoft.Win32.Registry.CurrentUser.OpenSubKey(strHostingKey))
     End Sub
 End Class
