@@ -16,12 +16,10 @@ Namespace WebDav
     Public Class WebDavCredential
         Public ReadOnly User As String
         Public ReadOnly Password As String
-        Public ReadOnly Type As AuthType
 
         Public Sub New(strUser As String, strPassword As String, eType As AuthType)
             User = strUser
             Password = strPassword
-            Type = eType
         End Sub
     End Class
 
