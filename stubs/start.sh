@@ -20,7 +20,7 @@ data="${XDG_DATA_HOME:-$HOME/.local/share}/CorreoPlusDesktop.servers"
 mkdir -p "$data/webdav"
 sed "s#{WEBDAV}#http://127.0.0.1:$dav_port#; s#{FTP}#127.0.0.1:2121#" "$root/stubs/accounts.xml" > "$data/accounts.xml"
 mono "$api/ApiServer.exe" "$api_port" "$data/accounts.xml" &
-rclone serve webdav "$data" --addr "127.0.0.1:$dav_port" --user "$user" --pass "$password" &
+rclone serve webdav "$data" --addr "127.0.0.1:$dav_port" --dir-cache-time 0s --user "$user" --pass "$password" &
 trap 'kill $(jobs -p) 2>/dev/null' EXIT
 
 cat > "$app/Correo Plus Desktop.exe.config" <<CONFIG

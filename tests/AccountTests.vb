@@ -54,8 +54,8 @@ Public Class AccountTests
 
         Dim hostings As List(Of InfoHosting) = Utils.GetHostings(DemoUser, DemoPassword)
 
-        Assert.Equal({FtpHost & "|demo|FTPDH", "127.0.0.1:2100|otro|FTP"},
-                     hostings.ConvertAll(Function(h) h.Host & "|" & h.User & "|" & h.Protocol.ToString()))
+        Assert.Equal({FtpHost & "|demo|demo|FTPDH", "127.0.0.1:2100|otro|clave|FTP"},
+                     hostings.ConvertAll(Function(h) h.Host & "|" & h.User & "|" & h.PassWord & "|" & h.Protocol.ToString()))
         Assert.Equal({"127.0.0.1:2100"}, Utils.GetHostings(DemoUser, "mala").ConvertAll(Function(h) h.Host))
     End Sub
 

@@ -113,6 +113,10 @@ Public Class ProgramTests
         For Each strName As String In {"cambia local.txt", "cambia remoto.txt", "borra local.txt", "borra remoto.txt"}
             File.WriteAllText(Path.Combine(strLocalRoot, strName), "1")
         Next
+        For Each strName As String In {"borra local", "borra remoto"}
+            Directory.CreateDirectory(Path.Combine(strLocalRoot, strName))
+            File.WriteAllText(Path.Combine(strLocalRoot, strName, "dentro.txt"), "1")
+        Next
         Open()
         SyncAndWait()
 
@@ -122,14 +126,18 @@ Public Class ProgramTests
         File.SetLastWriteTime(Path.Combine(strRemoteRoot, "cambia remoto.txt"), Now.AddMinutes(5))
         File.Delete(Path.Combine(strLocalRoot, "borra local.txt"))
         File.Delete(Path.Combine(strRemoteRoot, "borra remoto.txt"))
+        Directory.Delete(Path.Combine(strLocalRoot, "borra local"), True)
+        Directory.Delete(Path.Combine(strRemoteRoot, "borra remoto"), True)
         SyncAndWait()
 
         Assert.Equal("2 local", File.ReadAllText(Path.Combine(strRemoteRoot, "cambia local.txt")))
         Assert.Equal("2 remoto", File.ReadAllText(Path.Combine(strLocalRoot, "cambia remoto.txt")))
-        Assert.False(File.Exists(Path.Combine(strRemoteRoot, "borra local.txt")))
-        Assert.False(File.Exists(Path.Combine(strLocalRoot, "borra remoto.txt")))
+        For Each strName As String In {"borra local.txt", "borra remoto.txt", "borra local", "borra remoto"}
+            Assert.False(File.Exists(Path.Combine(strRemoteRoot, strName)) OrElse Directory.Exists(Path.Combine(strRemoteRoot, strName)), "remote " & strName)
+            Assert.False(File.Exists(Path.Combine(strLocalRoot, strName)) OrElse Directory.Exists(Path.Combine(strLocalRoot, strName)), "local " & strName)
+        Next
         Dim strStatus As String = File.ReadAllText(Utils.GetConfigurationUserPath() & "/SyncStatus.txt")
-        Assert.DoesNotContain("borra", strStatus)
+        Assert.DoesNotContain("#borra", strStatus)
     End Sub
 
     <Fact>
@@ -170,5 +178,23 @@ Public Class ProgramTests
         Assert.Empty(form.lvTasks.Items)
         Assert.Empty(Sync.Configuration.Tasks.Tasks.Load(frmMain.CurrentCorreoPlus))
         Assert.Null(Microsoft.Win32.Registry.CurrentUser.OpenSubKey(strHostingKey))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteDuringItsRunCancelsItAndTheTaskStaysDeleted()
+        Dim tk As Task = SaveTask("CorreoPlus")
+        For i As Integer = 1 To 300
+            File.WriteAllText(Path.Combine(tk.LocalPath, "f" & i & ".txt"), "x")
+        Next
+        Open()
+        form.buSync.PerformClick()
+        WaitFor(Function() form.lvLog.Items.Count > 0)
+
+        form.lvTasks.Items(0).Selected = True
+        form.buDel.PerformClick()
+
+        WaitFor(Function() New Sync.Configuration.Executing.Tasks().Items.Count = 0)
+        WaitFor(Function() Directory.GetFiles(Utils.GetConfigurationUserPath() & "/Logs", "CorreoPlus_*.txt").Length = 1)
+        Assert.Empty(Sync.Configuration.Tasks.Tasks.Load(frmMain.CurrentCorreoPlus))
     End Sub
 End Class

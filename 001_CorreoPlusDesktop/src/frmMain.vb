@@ -136,6 +136,7 @@ Public Class frmMain
     Private Sub buDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buDel.Click
         If lvTasks.SelectedItems.Count = 0 Then Return
         Dim item As ListViewItem = lvTasks.SelectedItems(0)
+        buCancel_Click(sender, e)
         Sync.Configuration.Tasks.Tasks.Del(arrTasks(item.Index), CurrentCorreoPlus)
         arrTasks.RemoveAt(item.Index)
         item.Remove()

@@ -316,10 +316,10 @@ Module Syncronize
 
                 ' First pass: remote entries with no local match are created or downloaded.
                 ' IsPlainName keeps names such as .. or names with path characters from resolving
-                ' outside this folder.
+                ' outside this folder. Names with a record are left to the third pass.
                 For Each rf As Remoto.File In lsRemoteFiles
                     Dim lf As FileLocal = GetLocalFile(rf, lsLocalFiles)
-                    If lf Is Nothing AndAlso IsPlainName(rf.Name) Then
+                    If lf Is Nothing AndAlso IsPlainName(rf.Name) AndAlso Not htSinc.ContainsKey(Uri.UnescapeDataString(rf.Name)) Then
                         If rf.IsDirectory Then
                             IO.Directory.CreateDirectory(strLocalPath & "\" & rf.Name)
                         Else
@@ -330,12 +330,12 @@ Module Syncronize
                     SetAddValue(1)
                 Next
 
-                ' Second pass: local entries that are not excluded and have no remote match are
-                ' created or uploaded.
+                ' Second pass: local entries that are not excluded and have no remote match or
+                ' record are created or uploaded.
                 For Each lf As FileLocal In lsLocalFiles
                     If (Not tk.ExcludeFile(lf.File)) Then
                         Dim rf As Remoto.File = GetRemoteFile(lf, lsRemoteFiles)
-                        If rf Is Nothing Then
+                        If rf Is Nothing AndAlso Not htSinc.ContainsKey(lf.File.Name) Then
                             If lf.IsDirectory Then
                                 Remoto.Utils.CreateFolder(strURLPath & lf.File.Name, tk.Hosting, strResRemoto)
                             Else
@@ -389,9 +389,10 @@ Module Syncronize
 
                     ElseIf (Not lf Is Nothing) Then
                         ' The file is in the previous record but missing remotely. A local edit
-                        ' since the record means it is uploaded again. Otherwise the missing
-                        ' remote copy is taken as a deletion and is repeated locally.
-                        If (DateDiff(DateInterval.Second, sf.Local, lf.File.LastWriteTime) > 0) Then
+                        ' since the record means it is uploaded again. Otherwise, and always for a
+                        ' folder, the missing remote copy is taken as a deletion and is repeated
+                        ' locally with its content.
+                        If (Not lf.IsDirectory AndAlso DateDiff(DateInterval.Second, sf.Local, lf.File.LastWriteTime) > 0) Then
                             'Uploading File'
                             If Remoto.Utils.UploadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto) Then
                                 sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
@@ -399,7 +400,11 @@ Module Syncronize
 
                         Else
                             'Delete on local machine
-                            IO.File.Delete(strLocalPath & "\" & sf.Name)
+                            If lf.IsDirectory Then
+                                IO.Directory.Delete(strLocalPath & "\" & sf.Name, True)
+                            Else
+                                IO.File.Delete(strLocalPath & "\" & sf.Name)
+                            End If
                             If Not IO.File.Exists(strLocalPath & "\" & sf.Name) Then
                                 sf.Status = Configuration.Syncronice.ReviewStatus.Removed
                             End If
@@ -407,8 +412,8 @@ Module Syncronize
 
                     ElseIf (Not rf Is Nothing) Then
                         ' This mirrors the local-only case. A remote edit since the record is
-                        ' downloaded; otherwise the file is removed remotely.
-                        If (rf.LastUpdate > sf.Remote) Then
+                        ' downloaded; otherwise, and always for a folder, it is removed remotely.
+                        If (Not rf.IsDirectory AndAlso rf.LastUpdate > sf.Remote) Then
                             'Downloading File'
                             Remoto.Utils.DownloadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto)
                             If IO.File.Exists(strLocalPath & "\" & sf.Name) Then

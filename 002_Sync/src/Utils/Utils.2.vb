@@ -50,7 +50,7 @@ Partial Public Module Utils
                     End If
 
                     'asignamos valores
-                    Dim InfoAux As New Data.InfoHosting(Desencripta(RegVarAux.GetValue("User")), Desencripta(RegVarAux.GetValue("PassWord")), RegVar.GetSubKeyNames(i),
+                    Dim InfoAux As New Data.InfoHosting(Desencripta(RegVarAux.GetValue("User")), Desencripta(RegVarAux.GetValue("Password")), RegVar.GetSubKeyNames(i),
                                                         [Enum].Parse(GetType(Data.InfoHosting.ProtocolType), CStr(RegVarAux.GetValue("Protocol", Data.InfoHosting.ProtocolType.Unknown))))
 
 
