@@ -189,6 +189,9 @@ Public Class ProgramTests
         Open()
         form.buSync.PerformClick()
         WaitFor(Function() form.lvLog.Items.Count > 0)
+        ' A second "Sincronizar" during the run leaves the row tied to its run.
+        form.buSync.PerformClick()
+        Assert.Equal("En ejecución", State(0))
 
         form.lvTasks.Items(0).Selected = True
         form.buDel.PerformClick()

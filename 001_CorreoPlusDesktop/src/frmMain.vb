@@ -66,12 +66,12 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Encola las tareas que no están ya en espera; cada fila toma la marca de su nueva entrada.
+    ''' Encola las tareas que no están ya en espera ni en ejecución; cada fila toma la marca de su nueva entrada.
     ''' </summary>
     Private Sub buSync_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buSync.Click, tmSync.Tick
         Dim tskOn As New Tasks()
         For Each item As ListViewItem In lvTasks.Items
-            If item.SubItems(2).Text = "En espera" Then Continue For
+            If item.SubItems(2).Text = "En espera" OrElse item.SubItems(2).Text = "En ejecución" Then Continue For
             item.Tag = Guid.NewGuid().ToString()
             tskOn.Add(item.Text, Utils.AccionWithTask.Wait, item.Tag)
             item.SubItems(2).Text = "En espera"
