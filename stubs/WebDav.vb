@@ -105,22 +105,30 @@ Namespace WebDav
         End Function
 
         Private Function Send(strMethod As String, strUrl As String, body As Byte()) As Byte()
-            Dim request As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
-            request.Method = strMethod
-            If Credential IsNot Nothing Then request.Credentials = New NetworkCredential(Credential.User, Credential.Password)
-            If strMethod = "PROPFIND" Then request.Headers("Depth") = "1"
-            If body IsNot Nothing Then
-                request.ContentLength = body.Length
-                Using stream As IO.Stream = request.GetRequestStream()
-                    stream.Write(body, 0, body.Length)
+            Try
+                Dim request As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
+                request.Method = strMethod
+                If Credential IsNot Nothing Then request.Credentials = New NetworkCredential(Credential.User, Credential.Password)
+                If strMethod = "PROPFIND" Then request.Headers("Depth") = "1"
+                If body IsNot Nothing Then
+                    request.ContentLength = body.Length
+                    Using stream As IO.Stream = request.GetRequestStream()
+                        stream.Write(body, 0, body.Length)
+                    End Using
+                End If
+                Using response As WebResponse = request.GetResponse()
+                    Using ms As New IO.MemoryStream()
+                        response.GetResponseStream().CopyTo(ms)
+                        Return ms.ToArray()
+                    End Using
                 End Using
-            End If
-            Using response As WebResponse = request.GetResponse()
-                Using ms As New IO.MemoryStream()
-                    response.GetResponseStream().CopyTo(ms)
-                    Return ms.ToArray()
-                End Using
-            End Using
+            Catch ex As Exception When (Threading.Thread.CurrentThread.ThreadState And Threading.ThreadState.AbortRequested) <> 0
+                ' Mono's HttpWebRequest turns a Thread.Abort that reaches it into a WebException and the
+                ' abort is not raised again: it is raised here, as the thread's owner expects.
+                Threading.Thread.ResetAbort()
+                Threading.Thread.CurrentThread.Abort()
+                Throw
+            End Try
         End Function
     End Class
 End Namespace
