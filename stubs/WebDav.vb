@@ -105,8 +105,9 @@ Namespace WebDav
         End Function
 
         Private Function Send(strMethod As String, strUrl As String, body As Byte()) As Byte()
+            Dim request As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
             Try
-                Dim request As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
+                If (Threading.Thread.CurrentThread.ThreadState And Threading.ThreadState.AbortRequested) <> 0 Then Throw New WebException("Aborted")
                 request.Method = strMethod
                 If Credential IsNot Nothing Then request.Credentials = New NetworkCredential(Credential.User, Credential.Password)
                 If strMethod = "PROPFIND" Then request.Headers("Depth") = "1"
@@ -123,8 +124,11 @@ Namespace WebDav
                     End Using
                 End Using
             Catch ex As Exception When (Threading.Thread.CurrentThread.ThreadState And Threading.ThreadState.AbortRequested) <> 0
-                ' Mono's HttpWebRequest turns a Thread.Abort that reaches it into a WebException and the
-                ' abort is not raised again: it is raised here, as the thread's owner expects.
+                ' Mono's HttpWebRequest turns a Thread.Abort that reaches it into a WebException, and Mono does not
+                ' raise again one that a Catch elsewhere took: one left pending is raised when the thread next calls
+                ' Send, before any request is made, and one that reaches a request is raised here after that request
+                ' is aborted, so its connection is closed, as the thread's owner expects.
+                request.Abort()
                 Threading.Thread.ResetAbort()
                 Threading.Thread.CurrentThread.Abort()
                 Throw
