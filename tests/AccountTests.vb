@@ -12,7 +12,7 @@ Public Class AccountTests
     Public Sub TaskSavedLoadsBackIsUpgradedAndDeleted()
         Utils.UpdateRegistry(DemoUser, DemoPassword, True, True, DemoInstance)
         Dim hosting As New InfoHosting("demo", "demo", FtpHost, InfoHosting.ProtocolType.FTP)
-        Dim tk As New Task With {.Name = "Fotos", .LocalPath = "/tmp/fotos", .Hosting = hosting, .URLRemoto = "fotos",
+        Dim tk As New Task With {.Name = "Fotos d'Ana", .LocalPath = "/tmp/fotos", .Hosting = hosting, .URLRemoto = "fotos",
             .AllwaysAskUser = True, .LastSyncBegin = New Date(2026, 3, 4, 10, 20, 30), .LastSyncEnd = New Date(2026, 3, 4, 10, 25, 0),
             .WhenLocalNewFiles = Task.AccionFile.Ask, .WhenLocalLackFiles = Task.AccionFile.Anything,
             .WhenRemoteNewFiles = Task.AccionFile.Ask, .WhenRemoteLackFiles = Task.AccionFile.Anything,
@@ -21,12 +21,16 @@ Public Class AccountTests
             .ExcludeLinksFiles = True, .ExludeFiles = "db|tmp", .Log = Task.LogType.Detallado}
         Sync.Configuration.Tasks.Tasks.Save(tk)
 
+        ' Config.xml dates read back the same under a culture that puts the month first.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
         Dim loaded As List(Of Task) = Sync.Configuration.Tasks.Tasks.Load(New List(Of InfoHosting) From {hosting})
+        Threading.Thread.CurrentThread.CurrentCulture = culture
 
         Assert.Single(loaded)
         Dim back As Task = loaded(0)
         Assert.Same(hosting, back.Hosting)
-        Assert.Equal({"Fotos", "/tmp/fotos", "fotos", "db|tmp"}, {back.Name, back.LocalPath, back.URLRemoto, back.ExludeFiles})
+        Assert.Equal({"Fotos d'Ana", "/tmp/fotos", "fotos", "db|tmp"}, {back.Name, back.LocalPath, back.URLRemoto, back.ExludeFiles})
         Assert.Equal(tk.LastSyncBegin, back.LastSyncBegin)
         Assert.Equal(tk.LastSyncEnd, back.LastSyncEnd)
         Assert.Equal({True, True, True, True, True, True, True},
@@ -40,9 +44,14 @@ Public Class AccountTests
         Dim config As New Xml.XmlDocument()
         config.Load(Utils.GetConfigurationUserPath() & "/Config.xml")
         Assert.Equal("1.0", config.SelectSingleNode("//Version").InnerText)
-        Assert.Equal(CStr(CInt(InfoHosting.ProtocolType.FTPDH)), config.SelectSingleNode("//Task[@Name='Fotos']/@Protocol").Value)
+        Assert.Equal(CStr(CInt(InfoHosting.ProtocolType.FTPDH)), config.SelectSingleNode("//Task/@Protocol").Value)
 
-        Sync.Configuration.Tasks.Tasks.Del(back)
+        ' The remembered hosting stays while another task uses it, and goes with the last one.
+        Dim other As New Task With {.Name = "Otra", .Hosting = hosting}
+        Sync.Configuration.Tasks.Tasks.Save(other)
+        Sync.Configuration.Tasks.Tasks.Del(back, Nothing)
+        Assert.Contains(Utils.GetHostingsNotUser(), Function(h) h.Host = FtpHost)
+        Sync.Configuration.Tasks.Tasks.Del(other)
 
         Assert.Empty(Sync.Configuration.Tasks.Tasks.Load(New List(Of InfoHosting) From {hosting}))
         Assert.DoesNotContain(Utils.GetHostingsNotUser(), Function(h) h.Host = FtpHost)

@@ -87,28 +87,31 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub ListLayoutSavedLoadsBack()
-        Dim lv As New TaskListView("Nombre", "Ruta", "Estado") With {.GridLines = True, .ShowGroups = False}
+        Dim lv As New TaskListView("Nombre", "Ruta", "Estado", "Inicio", "Fin") With {.GridLines = True, .ShowGroups = False}
         lv.Columns(0).Width = 100
         lv.Columns(1).Width = 200
         lv.Columns(2).Width = 80
-        lv.Columns(2).DisplayIndex = 0
+        ' Shown as Estado, Fin, Ruta, Inicio, Nombre.
+        For Each i As Integer In {2, 4, 1, 3, 0}
+            lv.Columns(i).DisplayIndex = Array.IndexOf({2, 4, 1, 3, 0}, i)
+        Next
         Sync.Configuration.ListViewTasks.ListViewTasks.Save(lv)
 
-        Dim back As Object = New TaskListView("Nombre", "Ruta", "Estado", "Fin") With {.GridLines = False, .ShowGroups = True}
+        Dim back As Object = New TaskListView("Nombre", "Ruta", "Estado", "Inicio", "Fin", "Tamaño") With {.GridLines = False, .ShowGroups = True}
         Sync.Configuration.ListViewTasks.ListViewTasks.Load(back)
 
         Assert.True(back.GridLines)
         Assert.False(back.ShowGroups)
         Assert.Equal({100, 200, 80}, {back.Columns(0).Width, back.Columns(1).Width, back.Columns(2).Width})
-        Assert.Equal(0, back.Columns(2).DisplayIndex)
-        Assert.Equal({"Fin"}, back.Hidden)
+        Assert.Equal({4, 2, 0, 3, 1}, CType(back.Columns, ListView.ColumnHeaderCollection).Cast(Of ColumnHeader).Select(Function(c) c.DisplayIndex).Take(5))
+        Assert.Equal({"Tamaño"}, back.Hidden)
     End Sub
 
     <Fact>
     Public Sub TaskExcludesHiddenFilesAndItsExtensions()
         Dim strDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(strDir)
-        For Each strName As String In {".oculto", "copia.TMP", "datos.txt"}
+        For Each strName As String In {".oculto", "copia.TMP", "datos.txt", "LEEME"}
             File.WriteAllText(Path.Combine(strDir, strName), "x")
         Next
         Dim tk As New Task With {.ExcludeHidenFiles = True, .ExludeFiles = "db|tmp"}
@@ -118,6 +121,27 @@ Public Class LibraryTests
         Assert.False(Utils.ExcludeFileByTask(New FileInfo(Path.Combine(strDir, "datos.txt")), tk))
         tk.ExcludeHidenFiles = False
         Assert.False(Utils.ExcludeFileByTask(New FileInfo(Path.Combine(strDir, ".oculto")), tk))
+        tk.ExludeFiles = ""
+        Assert.False(Utils.ExcludeFileByTask(New FileInfo(Path.Combine(strDir, "LEEME")), tk))
+    End Sub
+
+    <Fact>
+    Public Sub TaskDatesWithoutSecondsLeaveNoFraction()
+        Dim tk As New Task With {.LastSyncBegin = New Date(2026, 3, 4, 10, 20, 30, 500), .LastSyncEnd = New Date(2026, 3, 4, 10, 25, 0, 250)}
+
+        Assert.Equal({New Date(2026, 3, 4, 10, 20, 0), New Date(2026, 3, 4, 10, 26, 0)}, {tk.LastSyncBegin(True), tk.LastSyncEnd(True)})
+    End Sub
+
+    <Fact>
+    Public Sub ChangingEveryQueuedTaskKeepsTheQueue()
+        Dim tskOn As New Sync.Configuration.Executing.Tasks()
+        tskOn.Add("Uno", Utils.AccionWithTask.Wait, "a")
+        tskOn.Add("Dos", Utils.AccionWithTask.Start, "b")
+
+        tskOn.Change(Nothing, Utils.AccionWithTask.CancelAll, Nothing)
+
+        Assert.Equal({"CancelAll", "CancelAll"}, tskOn.Items.ConvertAll(Function(v) v.State.ToString()))
+        Assert.Equal({"CancelAll", "CancelAll"}, New Sync.Configuration.Executing.Tasks().Items.ConvertAll(Function(v) v.State.ToString()))
     End Sub
 
     <Fact>

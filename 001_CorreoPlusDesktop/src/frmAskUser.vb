@@ -72,9 +72,8 @@ Public Class frmAskUser
 
                 pbLocalAdd.Image = bmFromIcon
 
-                ' These are exact matches: only Directory (16) or Directory plus ReadOnly (17)
-                ' count as a folder.
-                If fiFile.Attributes = 16 OrElse fiFile.Attributes = 17 Then
+                ' Any entry with the Directory attribute counts as a folder, whatever else it has.
+                If (fiFile.Attributes And IO.FileAttributes.Directory) = IO.FileAttributes.Directory Then
                     lblLocalAdd.Text = "Carpeta de archivos" + Chr(13) + Chr(10) + "modificado: " + fiFile.LastWriteTime.ToLongDateString + ", " + fiFile.LastWriteTime.ToLongTimeString
                 Else
                     lblLocalAdd.Text = FormatNumber(fiFile.Length) + " bytes" + Chr(13) + Chr(10) + "modificado: " + fiFile.LastWriteTime.ToLongDateString + ", " + fiFile.LastWriteTime.ToLongTimeString
@@ -128,12 +127,13 @@ Public Class frmAskUser
 
     ''' <summary>
     ''' Setting Image on an AutoSize box resizes it, which runs this handler. It puts the badge in
-    ''' the bottom-right corner of pbFTPReplace. For example, a 32x32 icon at (94,71) with a 13x12
-    ''' badge gives (113,91).
+    ''' the bottom-right corner of the box that resized, pbFTPReplace or pbFTPDel. For example, a
+    ''' 32x32 icon at (94,71) with a 13x12 badge gives (113,91).
     ''' </summary>
     Private Sub LocateWorldFTP(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbFTPReplace.SizeChanged, pbFTPDel.SizeChanged
-        pbFTPReplace.Parent.Controls.Add(pbWorldFTP)
-        pbWorldFTP.Location = New Point(pbFTPReplace.Left + pbFTPReplace.Width - pbWorldFTP.Width, pbFTPReplace.Top + pbFTPReplace.Height - pbWorldFTP.Height)
+        Dim pbFTP As PictureBox = sender
+        pbFTP.Parent.Controls.Add(pbWorldFTP)
+        pbWorldFTP.Location = New Point(pbFTP.Left + pbFTP.Width - pbWorldFTP.Width, pbFTP.Top + pbFTP.Height - pbWorldFTP.Height)
         pbWorldFTP.SendToBack()
         pbWorldFTP.BringToFront()
         pbWorldFTP.Update()

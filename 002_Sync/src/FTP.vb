@@ -95,8 +95,10 @@ Class FTP
     ''' </remarks>
     Public Function CreateFolder(ByVal strFolder As String, ByVal strUser As String, ByVal strPassword As String, ByRef strAction As String) As Boolean Implements Remoto.Protocolo.CreateFolder
         ' Success means the server answered MakeDirectory without error; the response itself is
-        ' not read.
-        Return Not GetResponse(strFolder, Net.WebRequestMethods.Ftp.MakeDirectory, strUser, strPassword, strAction) Is Nothing
+        ' not read, only closed.
+        Using ftpresponse As Net.FtpWebResponse = GetResponse(strFolder, Net.WebRequestMethods.Ftp.MakeDirectory, strUser, strPassword, strAction)
+            Return Not ftpresponse Is Nothing
+        End Using
     End Function
     ''' <summary>
     ''' Obtiene la Lista de archivos del servidor
@@ -221,18 +223,17 @@ Class FTP
                     strFechaHora = arFechaHoraDef(1) & "/" & arFechaHoraDef(0) & "/" & arFechaHoraDef(2)
                 Else
                     strFechaHora = regMatch.Groups("Date").Value
-                    arFechaHoraDef = strFechaHora.Split(" "c)
+                    arFechaHoraDef = strFechaHora.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
                     Select Case arFechaHoraDef.Length
-                        ' "Mar 5" splits into two parts, and the current year is added to give
-                        ' "5/Mar/<year>".
+                        ' "Mar 5" and "Mar  5" split into two parts, and the current year is added to
+                        ' give "5/Mar/<year>"; a date ahead of today is taken back a year below.
                         Case 2
                             'En la fecha string solo llevábamos MES y DIA le meto el Año actual
                             'Redimensiono el array
                             ReDim Preserve arFechaHoraDef(2)
                             arFechaHoraDef(2) = CStr(Now.Year)
-                        ' "Mar 5  2014" with a double space splits into "Mar", "5", "" and "2014".
-                        ' The year moves into the empty slot and the array is cut back to three
-                        ' items.
+                        ' Empty parts are dropped by the split, so "Mar 5  2014" gives three parts
+                        ' and this case does not arise.
                         Case 4
                             'Este es el sistema de fecha UNIX donde se lleva la hora en un campo y el año en otro
                             If arFechaHoraDef(2) = Nothing Then
@@ -248,6 +249,9 @@ Class FTP
                     ' Time is empty for the year-only patterns, so only the date is parsed and the
                     ' time is midnight.
                     ffFileFTP.LastUpdate = Date.Parse(strFechaHora & " " & regMatch.Groups("Time").Value)
+                    If regMatch.Groups("DateMS").Value = Nothing AndAlso regMatch.Groups("Time").Value <> Nothing AndAlso ffFileFTP.LastUpdate > Now.AddDays(1) Then
+                        ffFileFTP.LastUpdate = ffFileFTP.LastUpdate.AddYears(-1)
+                    End If
                 Catch exFecha As Exception
                     ' LastUpdate is a DateTime, so Nothing leaves it at DateTime.MinValue.
                     ffFileFTP.LastUpdate = Nothing
@@ -315,6 +319,7 @@ Class FTP
                     'Compruebo si tiene elementos, si no es así no hace falta explorar
                     If Not ftpFiles Is Nothing AndAlso ftpFiles.Count > 0 Then
                         For Each ftpSubfile As Remoto.File In ftpFiles
+                            If ftpSubfile.Name = "." OrElse ftpSubfile.Name = ".." Then Continue For
                             ' Children are removed before the parent, so the RemoveDirectory
                             ' request below targets a folder already emptied. Each child's log
                             ' overwrites strResp and is appended right after.
@@ -323,9 +328,13 @@ Class FTP
                         Next
                     End If
                 End If
-                Return Not GetResponse(strURLPath, Net.WebRequestMethods.Ftp.RemoveDirectory, strUser, strPassword, strResp) Is Nothing
+                Using ftpresponse As Net.FtpWebResponse = GetResponse(strURLPath, Net.WebRequestMethods.Ftp.RemoveDirectory, strUser, strPassword, strResp)
+                    Return Not ftpresponse Is Nothing
+                End Using
             Else
-                Return Not GetResponse(strURLPath, Net.WebRequestMethods.Ftp.DeleteFile, strUser, strPassword, strResp) Is Nothing
+                Using ftpresponse As Net.FtpWebResponse = GetResponse(strURLPath, Net.WebRequestMethods.Ftp.DeleteFile, strUser, strPassword, strResp)
+                    Return Not ftpresponse Is Nothing
+                End Using
             End If
         Catch ex As Exception
             ' Reaching here returns the function's default value, False.

@@ -7,7 +7,7 @@ Friend Class WD
 
     Public Function CreateFolder(strFolder As String, strUser As String, strPassword As String, ByRef strAction As String) As Boolean Implements Protocolo.CreateFolder
         Dim client As New WebDav.WebDavManager()
-        client.Credential = New WebDav.WebDavCredential(strUser, strPassword, WebDav.AuthType.Basic)
+        client.Credential = New WebDav.WebDavCredential(strUser, strPassword, WebDav.AuthType.Ntlm)
 
         Dim bResult As Boolean = False
         Dim strMsgError As String = ""
@@ -35,7 +35,7 @@ Friend Class WD
                 Else
                     fi.Name = wr.Name
                 End If
-                fi.Name = System.Web.HttpUtility.UrlDecode(fi.Name)
+                fi.Name = Uri.UnescapeDataString(fi.Name)
                 fi.FullName = u.Scheme & Uri.SchemeDelimiter & u.Authority & wr.Url
                 fi.Size = wr.Size
                 fi.AccessTo = wr.Modified
@@ -65,6 +65,7 @@ Friend Class WD
             Return True
 
         Catch ex As Exception
+            strAction &= "ERROR: " & ex.Message
             Return False
         End Try
     End Function
@@ -77,6 +78,7 @@ Friend Class WD
             Return (client.UploadFile(strURLPath, strLocalPath, False) <> -1)
 
         Catch ex As Exception
+            strAction &= "ERROR: " & ex.Message
             Return False
         End Try
     End Function
@@ -88,6 +90,7 @@ Friend Class WD
         Try
             Return (client.DownloadFile(strURLPath, strLocalPath) <> -1)
         Catch ex As Exception
+            strAction &= "ERROR: " & ex.Message
             Return False
         End Try
     End Function

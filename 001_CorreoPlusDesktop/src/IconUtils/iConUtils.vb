@@ -24,6 +24,10 @@ Module iConUtils
     Private Function ExtractIcon(ByVal hInst As Integer, ByVal lpszExeFileName As String, ByVal nIconIndex As Integer) As IntPtr
     End Function
 
+    <DllImport("user32.dll", EntryPoint:="DestroyIcon")>
+    Private Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
     ' Función principal
     Public Function GetBitmapByExtension(ByVal strExtension As String) As Bitmap
         Dim hInst As Integer
@@ -44,9 +48,11 @@ Module iConUtils
         ' Extraemos o icono do executable
         hIcon = ExtractIcon(hInst, strPath, lIndice)
 
-        ' Devolvemos a icona en formato Bitmap
+        ' Devolvemos a icona en formato Bitmap, e liberamos a icona extraída
         If hIcon <> IntPtr.Zero Then
-            Return System.Drawing.Icon.FromHandle(hIcon).ToBitmap()
+            Dim bmIcon As Bitmap = System.Drawing.Icon.FromHandle(hIcon).ToBitmap()
+            DestroyIcon(hIcon)
+            Return bmIcon
         Else
             ' Returned when no icon entry was found or extraction failed, so callers must handle
             ' Nothing.
@@ -60,6 +66,7 @@ Module iConUtils
     ''' </summary>
     Private Sub GetInfoIconByExtension(ByVal strExtension As String, ByRef strPath As String, ByRef lIndice As Long)
         Dim oBaseKey As RegistryKey
+        Dim oIconKey As RegistryKey = Nothing
 
         ' Abrimos o rexistro na raíz da extensión de clases
         ' Sen extensión usamos a clave "Folder"
@@ -73,14 +80,16 @@ Module iConUtils
             If strExtension <> Nothing Then
                 ' Obtemos o tipo de extensión, que é un apuntador a outra clave do rexistro
                 ' Se existe, imos a esa clave, que é onde se garda a ruta á icona
-                oBaseKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(oBaseKey.GetValue(""), False)
+                Dim oTypeKey As RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(oBaseKey.GetValue(""), False)
+                oBaseKey.Close()
+                oBaseKey = oTypeKey
                 If oBaseKey Is Nothing Then
                     Exit Sub
                 End If
             End If
 
             ' Abrimos a subclave DefaultIcon, no que se garda o nome do elemento cuxa icona nos interesa
-            Dim oIconKey As RegistryKey = oBaseKey.OpenSubKey("DefaultIcon")
+            oIconKey = oBaseKey.OpenSubKey("DefaultIcon")
             If oIconKey Is Nothing Then
                 Exit Sub
             End If
@@ -95,19 +104,20 @@ Module iConUtils
             If strIconDefault.Contains(",") Then
                 ' This splits at every comma and ignores text after a second one, so
                 ' "shell32.dll,4" gives path "shell32.dll" and index 4.
-                strPath = strIconDefault.Split(",")(0)
+                strPath = strIconDefault.Split(",")(0).Trim(""""c)
                 ' The index text converts implicitly to Long. A non-numeric index throws into the
                 ' Catch below, leaving strPath set and lIndice unchanged.
                 lIndice = strIconDefault.Split(",")(1)
             Else
                 ' Sen índice: usamos a ruta enteira e a primeira icona
-                strPath = strIconDefault
+                strPath = strIconDefault.Trim(""""c)
                 lIndice = 0
             End If
-            oIconKey.Close()
-            oBaseKey.Close()
         Catch ex As System.Exception
             Exit Sub
+        Finally
+            If oIconKey IsNot Nothing Then oIconKey.Close()
+            If oBaseKey IsNot Nothing Then oBaseKey.Close()
         End Try
     End Sub
 

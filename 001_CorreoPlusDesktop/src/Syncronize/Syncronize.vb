@@ -240,7 +240,8 @@ Module Syncronize
                 End If
             End If
 
-            thExec = Nothing
+            ' A run started after this one was cancelled keeps its thread.
+            If thExec Is Threading.Thread.CurrentThread Then thExec = Nothing
             UpdateToolTip()
             SetAddValue(0, 0, 0)
         End Try
@@ -314,16 +315,17 @@ Module Syncronize
                 ' loop below then advances one step per item.
                 SetAddValue(1, arrLocalFiles.Length + arrLocalDir.Length + lsRemoteFiles.Count + htSinc.Count)
 
-                ' First pass: remote entries with no local match are created or downloaded.
-                ' IsPlainName keeps names such as .. or names with path characters from resolving
-                ' outside this folder. Names with a record are left to the third pass.
+                ' First pass: remote entries with no local match are created or downloaded, under
+                ' their unescaped names. IsPlainName keeps names such as .. or names with path
+                ' characters from resolving outside this folder. Names with a record are left to
+                ' the third pass.
                 For Each rf As Remoto.File In lsRemoteFiles
                     Dim lf As FileLocal = GetLocalFile(rf, lsLocalFiles)
                     If lf Is Nothing AndAlso IsPlainName(rf.Name) AndAlso Not htSinc.ContainsKey(Uri.UnescapeDataString(rf.Name)) Then
                         If rf.IsDirectory Then
-                            IO.Directory.CreateDirectory(strLocalPath & "\" & rf.Name)
+                            IO.Directory.CreateDirectory(strLocalPath & "\" & Uri.UnescapeDataString(rf.Name))
                         Else
-                            Remoto.Utils.DownloadFile(strLocalPath & "\" & rf.Name, rf.FullName, tk.Hosting, strResRemoto)
+                            Remoto.Utils.DownloadFile(strLocalPath & "\" & Uri.UnescapeDataString(rf.Name), rf.FullName, tk.Hosting, strResRemoto)
                         End If
                     End If
                     lf = Nothing
@@ -515,7 +517,7 @@ Module Syncronize
                 ' remote list, so folders just created remotely from local ones are visited too.
                 For Each rf As Sync.Remoto.File In lsRemoteFiles
                     If (rf.IsDirectory AndAlso IsPlainName(rf.Name)) Then
-                        ExecSync(tk, strLocalPath & "\" & rf.Name, strURLPath & rf.Name, strAllLog)
+                        ExecSync(tk, strLocalPath & "\" & Uri.UnescapeDataString(rf.Name), strURLPath & rf.Name, strAllLog)
                     End If
                 Next
             Else

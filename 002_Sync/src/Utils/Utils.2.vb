@@ -7,11 +7,13 @@ Partial Public Module Utils
 
     Public Function GetDate(dDate As DateTime, bWithoutSeconds As Boolean, bUp As Boolean) As DateTime
         If bWithoutSeconds Then
-            If dDate.Second > 0 Then
+            ' Seconds and their fractions: what lies past the whole minute.
+            Dim lPastMinute As Long = dDate.Ticks Mod TimeSpan.TicksPerMinute
+            If lPastMinute > 0 Then
                 If bUp Then
-                    dDate = dDate.AddSeconds(60 - dDate.Second)
+                    dDate = dDate.AddTicks(TimeSpan.TicksPerMinute - lPastMinute)
                 Else
-                    dDate = dDate.AddSeconds(-dDate.Second)
+                    dDate = dDate.AddTicks(-lPastMinute)
                 End If
             End If
         End If
@@ -57,7 +59,9 @@ Partial Public Module Utils
                     If InfoAux.Protocol <> Data.InfoHosting.ProtocolType.FTPDH And InfoAux.Protocol <> Data.InfoHosting.ProtocolType.Unknown Then
                         lsResult.Add(InfoAux)
                     End If
+                    RegVarAux.Close()
                 Next
+                RegVar.Close()
             End If
         Catch ex As Exception
 
@@ -136,7 +140,7 @@ Partial Public Module Utils
         If Not bResult Then
             'Excluir por extenciones...
             Dim strFileExt As String = fiFile.Extension.Replace(".", Nothing)
-            For Each strExcludeItem As String In tk.ExludeFiles.Split("|")
+            For Each strExcludeItem As String In (tk.ExludeFiles & "").Split(New Char() {"|"c}, StringSplitOptions.RemoveEmptyEntries)
                 If strExcludeItem.ToLower = strFileExt.ToLower Then
                     bResult = True
                     strMsg &= vbTab & "... EXCLUIDO POR EXTENSIÓN"

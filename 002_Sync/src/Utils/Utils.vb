@@ -74,10 +74,11 @@ Partial Public Module Utils
     ''' </summary>
     Public Sub ReadRegistry(ByRef strUser As String, ByRef strPwd As String, ByRef bAutoConnect As Boolean, ByVal bRemember As Boolean, Optional ByRef strInstance As String = "", Optional ByRef iInterval As Integer = 5, _
                             Optional ByRef bAutoLocal As Boolean = False)
+        Dim rkLocal As RegistryKey = Nothing
         Try
 
             Dim bDescripta As Boolean
-            Dim rkLocal As RegistryKey = Registry.CurrentUser.OpenSubKey(k_Registry & GetCurrentNameUser, False)
+            rkLocal = Registry.CurrentUser.OpenSubKey(k_Registry & GetCurrentNameUser, False)
             bDescripta = rkLocal.GetValue("Remember", False)
 
             If Not bRemember AndAlso Not bDescripta Then
@@ -97,8 +98,6 @@ Partial Public Module Utils
 
             bRemember = bDescripta
 
-            rkLocal.Close()
-
         Catch ex As SecurityException
 
             strUser = Nothing
@@ -109,6 +108,8 @@ Partial Public Module Utils
             strUser = Nothing
             strPwd = Nothing
 
+        Finally
+            If rkLocal IsNot Nothing Then rkLocal.Close()
         End Try
     End Sub
 

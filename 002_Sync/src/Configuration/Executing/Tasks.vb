@@ -113,13 +113,13 @@ Namespace Configuration.Executing
             xmlDoc = Nothing
 
             ' The in-memory entry is matched separately from the file node, with a Nothing tag
-            ' matching any tag.
+            ' matching any tag; with no name and no tag every entry takes the new State, as in the file.
             Dim vTask As Value = GetValue(strTask, strTag)
             If Not vTask Is Nothing Then
                 vTask.State = eState
             Else
                 If strTask = Nothing AndAlso strTag = Nothing Then
-                    arr = Nothing
+                    arr.ForEach(Sub(v) v.State = eState)
                 End If
             End If
             End SyncLock
@@ -184,7 +184,7 @@ Namespace Configuration.Executing
 
         ''' <summary>
         ''' A missing file yields an unsaved document with an empty tasks element. Other load errors
-        ''' are retried once, and the document is returned even if both loads fail.
+        ''' are retried once, and Nothing is returned if both loads fail.
         ''' </summary>
         Private Function GetXML() As XmlDocument
             Dim xmlDoc As New XmlDocument
@@ -198,6 +198,7 @@ Namespace Configuration.Executing
                 Try
                     xmlDoc.Load(PathTasksFileXML)
                 Catch ex2 As Exception
+                    xmlDoc = Nothing
                 End Try
             End Try
 

@@ -66,14 +66,15 @@ Namespace Configuration.ListViewTasks
                     End If
                 Next
                 ' The second pass restores display order, matching each saved Col to a column by
-                ' Name against the stored Key.
-                For Each z In nd.ChildNodes
+                ' Name against the stored Key. Cols are taken by ascending DisplayIndex, so a move
+                ' never shifts a column already put in its place.
+                For Each z In nd.ChildNodes.Cast(Of XmlNode).OrderBy(Function(c) CInt(GetAtributeValueAtNodeXML(c, "DisplayIndex")))
                     w = CInt(GetAtributeValueAtNodeXML(z, "DisplayIndex"))
                     For Each col In lv.Columns
                         If col.Name = GetAtributeValueAtNodeXML(z, "Key") Then
-                            ' Only a column whose collection index differs from the stored
-                            ' DisplayIndex is moved.
-                            If col.Index = w Then
+                            ' Only a column whose current DisplayIndex differs from the stored
+                            ' one is moved.
+                            If col.DisplayIndex = w Then
                                 Exit For
                             Else
                                 col.DisplayIndex = w

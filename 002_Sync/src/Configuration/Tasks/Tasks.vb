@@ -84,7 +84,7 @@ Namespace Configuration.Tasks
             If nd Is Nothing Then Throw New Exception("No se ha cargado correctamente el XML.")
             ' A task is identified by its Host and Name together; when no node matches, a new one
             ' holding those two attributes is appended.
-            Dim ndTask As XmlNode = nd.SelectSingleNode("Task[@Host='" & tsTask.Hosting.Host & "' and @Name='" & tsTask.Name & "']")
+            Dim ndTask As XmlNode = nd.SelectSingleNode("Task[@Host=" & XPathLiteral(tsTask.Hosting.Host) & " and @Name=" & XPathLiteral(tsTask.Name) & "]")
             blnExists = True
             If ndTask Is Nothing Then 'si no la encontramos la creamos
                 Dim child As XmlNode = xml.CreateNode(XmlNodeType.Element, Nothing, "Task", Nothing)
@@ -152,7 +152,7 @@ Namespace Configuration.Tasks
                 If nd.ChildNodes.Count = 0 Then Exit Sub
                 ' The two chained predicates require both Host and Name to match, the same key
                 ' Save uses.
-                Dim ndTask As XmlNode = nd.SelectSingleNode("Task[@Host='" & tsTask.Hosting.Host & "'][@Name='" & tsTask.Name & "']")
+                Dim ndTask As XmlNode = nd.SelectSingleNode("Task[@Host=" & XPathLiteral(tsTask.Hosting.Host) & "][@Name=" & XPathLiteral(tsTask.Name) & "]")
                 If ndTask Is Nothing Then Exit Sub
                 nd.RemoveChild(ndTask)
                 ' The file is written before the remaining tasks for the host are counted.
@@ -179,15 +179,14 @@ Namespace Configuration.Tasks
             Dim nd As XmlNode = GetNodeUserAtXML(xml, "Tasks")
             If Not nd Is Nothing Then
                 If nd.ChildNodes.Count = 0 Then Exit Sub
-                Dim ndTask As XmlNode = nd.SelectSingleNode("Task[@Host='" & tsTask.Hosting.Host & "'][@Name='" & tsTask.Name & "']")
+                Dim ndTask As XmlNode = nd.SelectSingleNode("Task[@Host=" & XPathLiteral(tsTask.Hosting.Host) & "][@Name=" & XPathLiteral(tsTask.Name) & "]")
                 If ndTask Is Nothing Then Exit Sub
                 nd.RemoveChild(ndTask)
                 xml.Save(XMLUtils.PathFileConfigXML)
                 Dim arrHostings As New List(Of InfoHosting)
                 arrHostings.Add(tsTask.Hosting)
-                ' Here the remaining tasks are counted for cs.RemoteURL, while the entry removed
-                ' is tsTask.Hosting.Host.
-                Dim arrTask As List(Of Task) = Load(cs)
+                ' The remaining tasks are counted for the host whose entry would be removed.
+                Dim arrTask As List(Of Task) = Load(arrHostings)
                 If arrTask.Count = 0 Then DelHostingNotUser(tsTask.Hosting.Host)
                 arrHostings = Nothing
             End If

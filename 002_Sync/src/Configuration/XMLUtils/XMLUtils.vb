@@ -40,8 +40,8 @@ Namespace Configuration.XMLUtils
                     If xml Is Nothing Then
                         Return Nothing
                     Else
-                        curUser = xml.SelectSingleNode("//User[@Name='" & GetCurrentNameUser() & "']" & IIf(strNode <> Nothing, "/" & strNode, Nothing))
-                        UpdateXML(xml, curUser)
+                        ' The upgrade works on the user node; the node asked for is selected below.
+                        UpdateXML(xml, xml.SelectSingleNode("//User[@Name='" & GetCurrentNameUser() & "']"))
                     End If
                 End If
 
@@ -61,7 +61,7 @@ Namespace Configuration.XMLUtils
         Private Sub UpdateXML(xml As XmlDocument, ByRef curUser As XmlNode)
             If curUser Is Nothing Then Return
 
-            If curUser.SelectSingleNode("//Version") Is Nothing Then
+            If curUser.SelectSingleNode("Version") Is Nothing Then
                 Dim tmpNode As XmlNode = xml.CreateNode(XmlNodeType.Element, "Version", "")
                 tmpNode.AppendChild(xml.CreateTextNode("1.0"))
                 curUser.AppendChild(tmpNode)
@@ -75,7 +75,7 @@ Namespace Configuration.XMLUtils
                 ' so no later call adds Protocol data.
                 If Not arrHostin Is Nothing AndAlso arrHostin.Count > 0 Then
                     For Each infoService As InfoHosting In arrHostin
-                        Dim node As XmlNode = xml.SelectSingleNode("//Task[@Host='" & infoService.Host & "']")
+                        Dim node As XmlNode = curUser.SelectSingleNode("Tasks/Task[@Host='" & infoService.Host & "']")
                         ' Only the first Task per host is looked at, and one that already has
                         ' Protocol is left unchanged.
                         If Not node Is Nothing AndAlso node.Attributes("Protocol") Is Nothing Then
@@ -93,10 +93,19 @@ Namespace Configuration.XMLUtils
                 End If
 
                 xml.Save(PathFileConfigXML)
-            ElseIf curUser.SelectSingleNode("//Version").InnerText <> "1.0" Then
+            ElseIf curUser.SelectSingleNode("Version").InnerText <> "1.0" Then
                 Throw New Exception("CAMBIO DE VERSION NO IDENTIFICADO")
             End If
         End Sub
+        ''' <summary>
+        ''' The value as an XPath string literal: between apostrophes, between quotes when it holds
+        ''' an apostrophe, or joined with concat() when it holds both.
+        ''' </summary>
+        Friend Function XPathLiteral(str As String) As String
+            If InStr(str, "'") = 0 Then Return "'" & str & "'"
+            If InStr(str, """") = 0 Then Return """" & str & """"
+            Return "concat('" & str.Replace("'", "',""'"",'") & "')"
+        End Function
         ''' <summary>
         ''' Returns Nothing when the node or the attribute is missing, because the resulting
         ''' exception is caught.
@@ -224,8 +233,8 @@ Namespace Configuration.XMLUtils
         End Function
         ''' <summary>
         ''' The offset is dropped. The date part yyyy-MM-dd is rebuilt as dd/MM/yyyy plus the first
-        ''' eight time characters and read by CDate in the current culture. Failure returns Nothing,
-        ''' meaning Date.MinValue.
+        ''' eight time characters and read in that format whatever the culture. Failure returns
+        ''' Nothing, meaning Date.MinValue.
         ''' </summary>
         Public Function XMLDateTimeToDateTime(str As String) As DateTime
             Dim dtResult As DateTime
@@ -238,7 +247,7 @@ Namespace Configuration.XMLUtils
                 strDate = arrDateTime(0)
                 strDate = strDate.Split("-")(2) & "/" & strDate.Split("-")(1) & "/" & strDate.Split("-")(0)
 
-                dtResult = CDate(strDate & " " & arrDateTime(1).Substring(0, 8))
+                dtResult = Date.ParseExact(strDate & " " & arrDateTime(1).Substring(0, 8), "dd/MM/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
             Catch ex As Exception
                 dtResult = Nothing
             End Try
