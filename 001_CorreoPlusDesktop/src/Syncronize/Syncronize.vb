@@ -315,10 +315,9 @@ Module Syncronize
                 ' loop below then advances one step per item.
                 SetAddValue(1, arrLocalFiles.Length + arrLocalDir.Length + lsRemoteFiles.Count + htSinc.Count)
 
-                ' First pass: remote entries with no local match are created or downloaded, under
-                ' their unescaped names. IsPlainName keeps names such as .. or names with path
-                ' characters from resolving outside this folder. Names with a record are left to
-                ' the third pass.
+                ' First pass: remote entries with no local match are created or downloaded.
+                ' IsPlainName keeps names such as .. or names with path characters from resolving
+                ' outside this folder. Names with a record are left to the third pass.
                 For Each rf As Remoto.File In lsRemoteFiles
                     Dim lf As FileLocal = GetLocalFile(rf, lsLocalFiles)
                     If lf Is Nothing AndAlso IsPlainName(rf.Name) AndAlso Not htSinc.ContainsKey(Uri.UnescapeDataString(rf.Name)) Then
