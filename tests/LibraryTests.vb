@@ -92,8 +92,9 @@ Public Class LibraryTests
         lv.Columns(1).Width = 200
         lv.Columns(2).Width = 80
         ' Shown as Estado, Fin, Ruta, Inicio, Nombre.
-        For Each i As Integer In {2, 4, 1, 3, 0}
-            lv.Columns(i).DisplayIndex = Array.IndexOf({2, 4, 1, 3, 0}, i)
+        Dim order As Integer() = {2, 4, 1, 3, 0}
+        For k As Integer = 0 To order.Length - 1
+            lv.Columns(order(k)).DisplayIndex = k
         Next
         Sync.Configuration.ListViewTasks.ListViewTasks.Save(lv)
 

@@ -48,7 +48,7 @@ Module iConUtils
         ' Extraemos o icono do executable
         hIcon = ExtractIcon(hInst, strPath, lIndice)
 
-        ' Devolvemos a icona en formato Bitmap, e liberamos a icona extraída
+        ' Devolvemos a icona en formato Bitmap
         If hIcon <> IntPtr.Zero Then
             Dim bmIcon As Bitmap = System.Drawing.Icon.FromHandle(hIcon).ToBitmap()
             DestroyIcon(hIcon)

@@ -113,7 +113,7 @@ Namespace Configuration.Executing
             xmlDoc = Nothing
 
             ' The in-memory entry is matched separately from the file node, with a Nothing tag
-            ' matching any tag; with no name and no tag every entry takes the new State, as in the file.
+            ' matching any tag.
             Dim vTask As Value = GetValue(strTask, strTag)
             If Not vTask Is Nothing Then
                 vTask.State = eState
