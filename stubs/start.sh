@@ -8,10 +8,10 @@ root="$(cd "$(dirname "$0")/.." && pwd)"
 api_port=${API_PORT:-8450}
 dav_port=${DAV_PORT:-8451}
 user=demo@correoplus.test password=demo instance=correoplus.test
-app="$root/001_CorreoPlusDesktop/src/bin/Debug/net48"
+app="$root/CorreoPlusDesktop/bin/Debug/net48"
 login="$root/stubs/FirstLogin/bin/Debug/net48"
 api="$root/stubs/ApiServer/bin/Debug/net48"
-for p in 001_CorreoPlusDesktop/src/CorreoPlusDesktop.vbproj stubs/FirstLogin/FirstLogin.vbproj stubs/ApiServer/ApiServer.vbproj; do
+for p in CorreoPlusDesktop/CorreoPlusDesktop.vbproj stubs/FirstLogin/FirstLogin.vbproj stubs/ApiServer/ApiServer.vbproj; do
   [ -d "$root/$(dirname "$p")/bin" ] || dotnet build "$root/$p" -nologo -v q
 done
 export MONO_IOMAP=all LANG=es_ES.UTF-8
