@@ -4,9 +4,7 @@ Option Infer Off
 Option Strict On
 
 Imports Sync.Data
-Imports Sync.Utility
 Imports System.IO
-Imports Sync.Logging
 
 Namespace Remoto
 ''' <summary>

@@ -5,10 +5,8 @@ Option Strict Off
 
 Imports CookComputing.XmlRpc
 Imports Sync.Configuration
-Imports Sync.Utility
 
 Imports Sync.Data
-Imports SyncFolder
 Imports Sync.Configuration.Syncronice
 Imports System.Net
 

@@ -3,8 +3,6 @@ Option Explicit On
 Option Infer Off
 Option Strict On
 
-Imports Sync.Utility
-
 Namespace Configuration.Syncronice
     ''' <summary>
     ''' Explicit numbers keep each status's value fixed if members are reordered.
