@@ -40,44 +40,44 @@ Namespace Configuration.ListViewTasks
                 ' An empty Columns node returns here, before xml is cleared at the end of this
                 ' block.
                 If nd.ChildNodes.Count = 0 Then Exit Sub
-                Dim v As Object
-                Dim w, x, y As Integer
-                Dim z, q As XmlNode
+                Dim oColumnDef As Object
+                Dim iDisplayIndex, iWidth, iColumn As Integer
+                Dim ndCol As XmlNode
                 Dim col As ColumnHeader
-                y = 0
-                ' y advances only for definitions that have a saved width, so the y-th entry of
-                ' lv.Columns gets the y-th saved width. Example: A=100, B missing, C=80 hides B
-                ' and sets Columns(0)=100 and Columns(1)=80.
-                For Each v In lv.ColumnsDef
-                    x = 0
-                    For Each q In nd.ChildNodes
-                        If v.Key = GetAtributeValueAtNodeXML(q, "Key") Then
-                            x = CInt(GetAtributeValueAtNodeXML(q, "Width"))
+                iColumn = 0
+                ' iColumn advances only for definitions that have a saved width, so the iColumn-th
+                ' entry of lv.Columns gets the iColumn-th saved width. Example: A=100, B missing,
+                ' C=80 hides B and sets Columns(0)=100 and Columns(1)=80.
+                For Each oColumnDef In lv.ColumnsDef
+                    iWidth = 0
+                    For Each ndCol In nd.ChildNodes
+                        If oColumnDef.Key = GetAtributeValueAtNodeXML(ndCol, "Key") Then
+                            iWidth = CInt(GetAtributeValueAtNodeXML(ndCol, "Width"))
                             Exit For
                         End If
                     Next
                     ' A definition whose Key is absent from the file, or whose stored width is 0,
                     ' is hidden rather than sized.
-                    If x = 0 Then
-                        lv.ShowColumn(v.Name) = False
+                    If iWidth = 0 Then
+                        lv.ShowColumn(oColumnDef.Name) = False
                     Else
-                        lv.Columns(y).Width = x
-                        y += 1
+                        lv.Columns(iColumn).Width = iWidth
+                        iColumn += 1
                     End If
                 Next
                 ' The second pass restores display order, matching each saved Col to a column by
                 ' Name against the stored Key. Cols are taken by ascending DisplayIndex, so a move
                 ' never shifts a column already put in its place.
-                For Each z In nd.ChildNodes.Cast(Of XmlNode).OrderBy(Function(c) CInt(GetAtributeValueAtNodeXML(c, "DisplayIndex")))
-                    w = CInt(GetAtributeValueAtNodeXML(z, "DisplayIndex"))
+                For Each ndCol In nd.ChildNodes.Cast(Of XmlNode).OrderBy(Function(c) CInt(GetAtributeValueAtNodeXML(c, "DisplayIndex")))
+                    iDisplayIndex = CInt(GetAtributeValueAtNodeXML(ndCol, "DisplayIndex"))
                     For Each col In lv.Columns
-                        If col.Name = GetAtributeValueAtNodeXML(z, "Key") Then
+                        If col.Name = GetAtributeValueAtNodeXML(ndCol, "Key") Then
                             ' Only a column whose current DisplayIndex differs from the stored
                             ' one is moved.
-                            If col.DisplayIndex = w Then
+                            If col.DisplayIndex = iDisplayIndex Then
                                 Exit For
                             Else
-                                col.DisplayIndex = w
+                                col.DisplayIndex = iDisplayIndex
                                 Exit For
                             End If
                         End If
