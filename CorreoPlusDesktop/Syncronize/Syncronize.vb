@@ -86,11 +86,11 @@ Module Syncronize
     ''' </summary>
     Friend ReadOnly Property TaskRunning() As String
         Get
-            Dim bIsLastCancelling As Boolean = True
+            Dim bIsExecuting As Boolean = True
             Dim tskOn As New Sync.Configuration.Executing.Tasks()
 
-            bIsLastCancelling = thExec IsNot Nothing
-            If (bIsLastCancelling AndAlso
+            bIsExecuting = thExec IsNot Nothing
+            If (bIsExecuting AndAlso
                 tskOn.Items.Count > 0 AndAlso
                 tskOn.Items(tskOn.Items.Count - 1).State = Sync.Utils.Utils.AccionWithTask.Start) Then
                 Return tskOn.Items(tskOn.Items.Count - 1).Name
@@ -155,7 +155,7 @@ Module Syncronize
 
     Private Sub ExecTask(ByVal obj As Object)
         Dim tk As Task = obj(0)
-        Dim tskActual As Sync.Configuration.Executing.Value = CType(obj(1), Object)
+        Dim tskActual As Sync.Configuration.Executing.Value = obj(1)
 
         Dim strAppName As String = "CorreoPlus"
         Dim strAllLog As String = Nothing
@@ -371,16 +371,16 @@ Module Syncronize
                             ' recorded dates is measured in minutes, and the larger change wins.
                             ' For example, local 12 minutes after the record and remote 5 minutes
                             ' after gives an upload. Equal values leave both copies as they are.
-                            Dim nLVin As Long = DateDiff(DateInterval.Minute, sf.Local, lf.File.LastWriteTime)
-                            Dim nLVde As Long = DateDiff(DateInterval.Minute, sf.Remote, rf.LastUpdate)
+                            Dim nLocalMinutes As Long = DateDiff(DateInterval.Minute, sf.Local, lf.File.LastWriteTime)
+                            Dim nRemoteMinutes As Long = DateDiff(DateInterval.Minute, sf.Remote, rf.LastUpdate)
 
-                            If (nLVin > nLVde) Then
+                            If (nLocalMinutes > nRemoteMinutes) Then
                                 'Uploading File'
                                 If Remoto.Utils.UploadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto) Then
                                     sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
                                 End If
 
-                            ElseIf (nLVin < nLVde) Then
+                            ElseIf (nLocalMinutes < nRemoteMinutes) Then
                                 'Downloading File'
                                 If Remoto.Utils.DownloadFile(strLocalPath & "\" & sf.Name, strURLPath & sf.Name, tk.Hosting, strResRemoto) Then
                                     sf.Status = Configuration.Syncronice.ReviewStatus.Reviewed
@@ -436,7 +436,7 @@ Module Syncronize
                 ' Lists the remote folder again after the transfers, up to six attempts (0 to 5).
                 ' If all of them fail, this folder's record is not saved and its subfolders are
                 ' not visited.
-                For iLLF As Integer = 0 To 5
+                For iAttempt As Integer = 0 To 5
                     lsRemoteFiles = Remoto.Utils.GetFiles(strURLPath, tk.Hosting, strResRemoto)
                     strAllLog = strAllLog & vbNewLine & strResRemoto
 
@@ -446,7 +446,7 @@ Module Syncronize
                         strAllLog = strAllLog & vbNewLine & "No se ha podido establecer la conexión con " & strURLPath
                     End If
 
-                    If iLLF = 5 Then
+                    If iAttempt = 5 Then
                         AddToLog("No se ha podido establecer la conexión con " & strURLPath, Sync.Utils.Utils.k_ColorError)
                         Return
                     End If
@@ -876,8 +876,6 @@ Module Syncronize
     End Sub
 
     Private Sub UpdateToolTip()
-        Dim strText As String = Nothing
-
         If (TaskRunning <> Nothing) Then
             ' NotifyIcon.Text is limited to 63 characters, so a long task name makes this throw.
             ' From ChangeStateTask that exception is caught and the default text is set.
