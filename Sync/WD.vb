@@ -3,14 +3,9 @@ Imports Sync.Remoto
 Friend Class WD
     Implements Protocolo
 
-    Dim strPathDownloads As String = My.Computer.FileSystem.SpecialDirectories.Temp
-
     Public Function CreateFolder(strFolder As String, strUser As String, strPassword As String, ByRef strAction As String) As Boolean Implements Protocolo.CreateFolder
         Dim client As New WebDav.WebDavManager()
         client.Credential = New WebDav.WebDavCredential(strUser, strPassword, WebDav.AuthType.Ntlm)
-
-        Dim bResult As Boolean = False
-        Dim strMsgError As String = ""
 
         Return client.CreateDirectory(strFolder)
     End Function
@@ -38,7 +33,6 @@ Friend Class WD
                 fi.Name = Uri.UnescapeDataString(fi.Name)
                 fi.FullName = u.Scheme & Uri.SchemeDelimiter & u.Authority & wr.Url
                 fi.Size = wr.Size
-                fi.AccessTo = wr.Modified
                 fi.IsDirectory = wr.IsDirectory
                 fi.AccessTo = wr.Created
                 fi.LastUpdate = wr.Modified
