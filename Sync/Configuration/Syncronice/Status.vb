@@ -51,11 +51,11 @@ Namespace Configuration.Syncronice
         ''' Date.Parse uses the current culture, matching how ToString writes them.
         ''' </summary>
         Public Sub New(strFullField As String)
-            Dim arrVelues() As String = strFullField.Split(K_Separator)
+            Dim arrValues() As String = strFullField.Split(K_Separator)
 
-            strFile = arrVelues(0)
-            dtRemote = Date.Parse(arrVelues(1))
-            dtLocal = Date.Parse(arrVelues(2))
+            strFile = arrValues(0)
+            dtRemote = Date.Parse(arrValues(1))
+            dtLocal = Date.Parse(arrValues(2))
         End Sub
         Public Sub New(strNewFile As String, dtNewRemote As Date, dtNewLocal As Date)
             strFile = strNewFile
@@ -113,19 +113,17 @@ Namespace Configuration.Syncronice
         ''' Rewrites the whole file: lines of other folders are kept and this folder's lines are
         ''' replaced by the list. An empty list removes the folder.
         ''' </summary>
-        Public Sub SaveSincronization(strFolder As String, dict As List(Of SyncronizedFile))
+        Public Sub SaveSincronization(strFolder As String, lsFiles As List(Of SyncronizedFile))
             Dim strSave As String = Nothing
-            Dim arrValues() As String
             If System.IO.File.Exists(PathFileSincronization) Then
                 For Each strLine As String In System.IO.File.ReadAllLines(PathFileSincronization)
-                    arrValues = strLine.Split("#")
                     If Not strLine.StartsWith(strFolder & "#") Then
                         strSave &= strLine & vbCrLf
                     End If
                 Next
             End If
 
-            For Each syncFile As SyncronizedFile In dict
+            For Each syncFile As SyncronizedFile In lsFiles
                 strSave &= strFolder & "#" & syncFile.ToString & vbCrLf
             Next
 
