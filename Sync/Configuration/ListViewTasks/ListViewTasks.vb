@@ -94,7 +94,6 @@ Namespace Configuration.ListViewTasks
         ''' <remarks></remarks>
         Public Sub Save(ByVal lv As ListView)
             Dim strTrace As String = "- Inicializamos el guardado de la configuración..."
-            Dim x As Integer
             Dim att As XmlAttribute
             Dim nd, n As XmlNode
             Dim col As ColumnHeader
@@ -131,7 +130,6 @@ Namespace Configuration.ListViewTasks
                 ' columns the ListView has now.
                 nd.RemoveAll()
                 strTrace &= vbNewLine & "- Guardamos las configuraciones de las columnas..."
-                x = 0
                 For Each col In lv.Columns
                     ' Key, DisplayIndex and Width are the attributes Load reads back, so their
                     ' names must match there.
@@ -146,7 +144,6 @@ Namespace Configuration.ListViewTasks
                     att.Value = CStr(col.Width)
                     n.Attributes.Append(att)
                     nd.AppendChild(n)
-                    x += 1
                 Next
                 '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
                 '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++

@@ -79,13 +79,11 @@ Namespace Configuration.Tasks
         ''' Guardanos una tarea programada.
         ''' </summary>
         Public Sub Save(ByVal tsTask As Task)
-            Dim blnExists As Boolean
             Dim nd As XmlNode = GetNodeAtXMLConfigToSave(xml, "Tasks")
             If nd Is Nothing Then Throw New Exception("No se ha cargado correctamente el XML.")
             ' A task is identified by its Host and Name together; when no node matches, a new one
             ' holding those two attributes is appended.
             Dim ndTask As XmlNode = nd.SelectSingleNode("Task[@Host=" & XPathLiteral(tsTask.Hosting.Host) & " and @Name=" & XPathLiteral(tsTask.Name) & "]")
-            blnExists = True
             If ndTask Is Nothing Then 'si no la encontramos la creamos
                 Dim child As XmlNode = xml.CreateNode(XmlNodeType.Element, Nothing, "Task", Nothing)
                 Dim att As XmlAttribute
@@ -99,7 +97,6 @@ Namespace Configuration.Tasks
                 child.Attributes.Append(att)
 
                 ndTask = nd.AppendChild(child)
-                blnExists = False
 
             End If
 
