@@ -38,8 +38,7 @@ Public Class AppVersion
     Public Sub SetLevel(ByVal strValue As String)
         ' On text it cannot parse, TryParse writes the default into eNivel, resetting the level to
         ' the zero member. Numeric text parses even when it matches no member.
-        If System.Enum.TryParse(Of LevelAuth)(strValue, eNivel) Then
-        End If
+        System.Enum.TryParse(Of LevelAuth)(strValue, eNivel)
     End Sub
     Private eNivel As LevelAuth
 

@@ -33,12 +33,12 @@ Namespace XmlRpc
                                                  SecurityProtocolType.Tls11 Or
                                                  SecurityProtocolType.Tls12
 
-                Dim instense As GetHostingsItf = DirectCast(XmlRpcProxyGen.Create(GetType(GetHostingsItf)), GetHostingsItf)
-                instense.Url = My.Settings.Default.XmlRpcHost & "/special/dhRpc/interface.php"
+                Dim proxy As GetHostingsItf = DirectCast(XmlRpcProxyGen.Create(GetType(GetHostingsItf)), GetHostingsItf)
+                proxy.Url = My.Settings.Default.XmlRpcHost & "/special/dhRpc/interface.php"
 
                 ' Credentials travel as method parameters here, while the configuration call sends
                 ' them as HTTP credentials.
-                Dim retorno As [Object] = instense.GetValues(strUser, strPassWord)
+                Dim retorno As [Object] = proxy.GetValues(strUser, strPassWord)
                 ' The server may answer a plain false instead of an array; that is treated as no
                 ' data.
                 If retorno.GetType() Is GetType(Boolean) Then
@@ -107,18 +107,18 @@ Namespace XmlRpc
                                                  SecurityProtocolType.Tls11 Or
                                                  SecurityProtocolType.Tls12
 
-                Dim instense As GetCorreoPlusItf = DirectCast(XmlRpcProxyGen.Create(GetType(GetCorreoPlusItf)), GetCorreoPlusItf)
-                instense.Url = My.Settings.Default.XmlRpcHost & "/special/api.php"
+                Dim proxy As GetCorreoPlusItf = DirectCast(XmlRpcProxyGen.Create(GetType(GetCorreoPlusItf)), GetCorreoPlusItf)
+                proxy.Url = My.Settings.Default.XmlRpcHost & "/special/api.php"
 
                 Dim tracer As XmlRpcTracer = New XmlRpcTracer
 
                 ' The tracer writes each request and response, including the server's reply, to
                 ' trace output.
-                tracer.Attach(instense)
+                tracer.Attach(proxy)
 
-                instense.Credentials = New NetworkCredential(strUser, strPassWord)
+                proxy.Credentials = New NetworkCredential(strUser, strPassWord)
 
-                Dim retorno As [Object] = instense.GetValues(strInstance, "CorreoPlusDesktop")
+                Dim retorno As [Object] = proxy.GetValues(strInstance, "CorreoPlusDesktop")
                 If retorno.GetType() Is GetType(Boolean) Then
                     '' El servidor devuelve false en el caso de que la IP de la aplicación no haya sido
                     '' autorizada previamente.

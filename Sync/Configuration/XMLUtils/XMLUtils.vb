@@ -69,12 +69,12 @@ Namespace Configuration.XMLUtils
                 Dim strPassword As String = Nothing
 
                 ReadRegistry(strUser, strPassword, False, True, "", 5, False)
-                Dim arrHostin As List(Of InfoHosting) = GetHostings(strUser, strPassword)
+                Dim arrHostings As List(Of InfoHosting) = GetHostings(strUser, strPassword)
 
                 ' An empty or Nothing hosting list still marks the document as 1.0 and saves it,
                 ' so no later call adds Protocol data.
-                If Not arrHostin Is Nothing AndAlso arrHostin.Count > 0 Then
-                    For Each infoService As InfoHosting In arrHostin
+                If Not arrHostings Is Nothing AndAlso arrHostings.Count > 0 Then
+                    For Each infoService As InfoHosting In arrHostings
                         Dim node As XmlNode = curUser.SelectSingleNode("Tasks/Task[@Host='" & infoService.Host & "']")
                         ' Only the first Task per host is looked at, and one that already has
                         ' Protocol is left unchanged.
