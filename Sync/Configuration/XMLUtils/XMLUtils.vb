@@ -27,8 +27,6 @@ Namespace Configuration.XMLUtils
         ''' </summary>
         Friend Function GetNodeUserAtXML(ByRef xml As XmlDocument, Optional strNode As String = Nothing) As XmlNode
             Try
-                Dim curUser As XmlNode = Nothing
-
                 If xml Is Nothing Then
                     xml = New XmlDocument()
                     Try
@@ -45,9 +43,7 @@ Namespace Configuration.XMLUtils
                     End If
                 End If
 
-                If curUser Is Nothing Then curUser = xml.SelectSingleNode("//User[@Name='" & GetCurrentNameUser() & "']" & IIf(strNode <> Nothing, "/" & strNode, Nothing))
-
-                Return curUser
+                Return xml.SelectSingleNode("//User[@Name='" & GetCurrentNameUser() & "']" & IIf(strNode <> Nothing, "/" & strNode, Nothing))
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
 
