@@ -88,7 +88,7 @@ Public Class frmMain
             Dim item As ListViewItem = FindRow(entry.Tag)
             If entry.State = Utils.AccionWithTask.Wait AndAlso item IsNot Nothing Then
                 vRunning = entry
-                ChangeStateItTask_off(lvTasks, entry.Tag, Utils.AccionWithTask.Start)
+                ChangeStateItemTask(lvTasks, entry.Tag, Utils.AccionWithTask.Start)
                 Syncronize.ExecuteSync(arrTasks(item.Index), entry)
                 Return
             End If
@@ -112,7 +112,7 @@ Public Class frmMain
     Private Sub EndRun()
         Dim tskOn As New Tasks()
         Dim entry As Value = tskOn(vRunning.Name, vRunning.Tag)
-        ChangeStateItTask_off(lvTasks, vRunning.Tag, If(entry Is Nothing, Utils.AccionWithTask.Finish, entry.State))
+        ChangeStateItemTask(lvTasks, vRunning.Tag, If(entry Is Nothing, Utils.AccionWithTask.Finish, entry.State))
         tskOn.Remove(vRunning.Name, vRunning.Tag)
         vRunning = Nothing
         RunNext()
@@ -125,7 +125,7 @@ Public Class frmMain
         If entry Is Nothing Then Return
 
         Syncronize.CancelTask(entry)
-        ChangeStateItTask_off(lvTasks, entry.Tag, Utils.AccionWithTask.Cancel)
+        ChangeStateItemTask(lvTasks, entry.Tag, Utils.AccionWithTask.Cancel)
         tskOn.Remove(entry.Name, entry.Tag)
         If vRunning IsNot Nothing AndAlso vRunning.Tag = entry.Tag Then
             vRunning = Nothing

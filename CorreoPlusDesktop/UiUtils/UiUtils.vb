@@ -4,7 +4,7 @@ Imports Sync.Utils
 Namespace UiUtils
 Module UiUtils
     ' Solo pasamos o obxecto LV para que actualice a súa propiedade si a hay
-    Public Sub ChangeStateItTask_off(ByVal lv As ListView, ByVal strTag As String, ByVal eaccion As Utils.AccionWithTask)
+    Public Sub ChangeStateItemTask(ByVal lv As ListView, ByVal strTag As String, ByVal eaccion As Utils.AccionWithTask)
         Dim item As ListViewItem = Nothing
 
         ' Buscamos o elemento cunha determinada tag para cambiarle o estado
@@ -68,19 +68,19 @@ Module UiUtils
 
     Friend Function FriendlyLocalPath(ByVal strFolder As String) As String
         ' Creamos unha versión amigable da ruta local
-        Dim strForRPT As String = strFolder
+        Dim strFriendlyPath As String = strFolder
         ' Folders inside the profile are renamed before the UserProfile prefix is replaced, so
         ' they keep their own names.
-        strForRPT = strForRPT.Replace(My.Computer.FileSystem.SpecialDirectories.Desktop, "Escritorio")
-        strForRPT = strForRPT.Replace(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "Mis Documentos")
-        strForRPT = strForRPT.Replace(My.Computer.FileSystem.SpecialDirectories.MyMusic, "Mi música")
-        strForRPT = strForRPT.Replace(My.Computer.FileSystem.SpecialDirectories.MyPictures, "Mis imágenes")
-        strForRPT = strForRPT.Replace(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Usuario")
+        strFriendlyPath = strFriendlyPath.Replace(My.Computer.FileSystem.SpecialDirectories.Desktop, "Escritorio")
+        strFriendlyPath = strFriendlyPath.Replace(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "Mis Documentos")
+        strFriendlyPath = strFriendlyPath.Replace(My.Computer.FileSystem.SpecialDirectories.MyMusic, "Mi música")
+        strFriendlyPath = strFriendlyPath.Replace(My.Computer.FileSystem.SpecialDirectories.MyPictures, "Mis imágenes")
+        strFriendlyPath = strFriendlyPath.Replace(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Usuario")
 
         ' This runs after the folder renames, so Desktop plus "\Work" becomes "Escritorio > Work".
-        strForRPT = strForRPT.Replace("\", " > ")
+        strFriendlyPath = strFriendlyPath.Replace("\", " > ")
 
-        Return strForRPT
+        Return strFriendlyPath
     End Function
 
 End Module
