@@ -1,7 +1,7 @@
 Imports Sync.Data
 Imports Sync.Utils
 
-' J8 to J10 and the account's configuration, through the Sync library against the API stand-in.
+' Task configuration, hostings, remembered credentials and the account's configuration, through the Sync library against the API stand-in.
 Public Class AccountTests
     Public Sub New()
         Servers.StartApi()

@@ -2,7 +2,7 @@ Imports Sync.Data
 Imports Sync.Utils
 Imports Sync.Configuration.Syncronice
 
-' J7 against the FTP server, J11, and the rules the sync rests on.
+' FTP transfers against the FTP server, the list layout, and the rules the sync rests on.
 Public Class LibraryTests
     Private ReadOnly ftp As New InfoHosting("demo", "demo", FtpHost, InfoHosting.ProtocolType.FTP)
 

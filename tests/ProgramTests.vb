@@ -2,7 +2,7 @@ Imports Sync.Data
 Imports Sync.Utils
 Imports CorreoPlusDesktop
 
-' J1 and J3 to J5 through the main window, against the API stand-in and rclone's WebDAV server.
+' Start, sync, queue, cancel and delete through the main window, against the API stand-in and rclone's WebDAV server.
 Public Class ProgramTests
     Implements IDisposable
 
